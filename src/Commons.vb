@@ -51,7 +51,7 @@ Module Commons
    ''' Always shows a modal critical box. The text passes through f_Format, so % tokens in the
    ''' context or exception text are expanded.
    ''' </summary>
-   Friend Sub p_HandleError(ByVal s_Context As String, ByVal s_Message As String, Optional ByRef o_Ex As System.Exception = Nothing)
+   Friend Sub p_HandleError(ByVal s_Context As String, Optional ByVal s_Message As String = "", Optional ByRef o_Ex As System.Exception = Nothing)
 
       Dim s_Error As String = "Error: " & s_Context
       If s_Message.Length > 0 Then s_Error &= vbCrLf & s_Message

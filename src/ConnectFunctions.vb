@@ -252,13 +252,13 @@ Module ConnectFunctions
 
                         Select Case CType(i_CommandArg, enumAPICommandArg)
                             Case enumAPICommandArg.aca_Resources
-                                o_D = o_G.AssetDictionaries(clsAssetDictionaries.enumAssetDictionaryType.adt_Resources)
+                                o_D = o_G.AssetDictionaries.Item(clsAssetDictionaries.enumAssetDictionaryType.adt_Resources)
 
                             Case enumAPICommandArg.aca_Contexts
-                                o_D = o_G.AssetDictionaries(clsAssetDictionaries.enumAssetDictionaryType.adt_Contexts)
+                                o_D = o_G.AssetDictionaries.Item(clsAssetDictionaries.enumAssetDictionaryType.adt_Contexts)
 
                             Case enumAPICommandArg.aca_Areas
-                                o_D = o_G.AssetDictionaries(clsAssetDictionaries.enumAssetDictionaryType.adt_Areas)
+                                o_D = o_G.AssetDictionaries.Item(clsAssetDictionaries.enumAssetDictionaryType.adt_Areas)
 
                         End Select
 

@@ -751,9 +751,9 @@ Private Sub p_ProcessDeferredActions()
                                              ReadOnly_:=True).Activate()
             End If
         Catch ex As Exception
-            Commons.p_HandleError(s_Preamble:="While opening " & s__DeferredDocument,
-                               s_Caller:="Exception",
-                               ex:=ex)
+            Commons.p_HandleError(s_Context:="While opening " & s__DeferredDocument,
+                               s_Message:="Exception",
+                               o_Ex:=ex)
         End Try
 
         s__DeferredDocument = String.Empty

@@ -859,7 +859,7 @@ Module Ribbon
                 Select Case e_ActivePage
                     Case clsRMPane.enumTaskPanePage.tpp_ActivityEditor
                         o_G.RMPane.ActivePage = e_ActivePage
-                        o_G.RMPane.Notify(o_G.Maps.ActiveMap, clsMap.enumMapNotification.edn_DocumentActivated)
+                        o_G.RMPane.Notify(o_G.Maps.ActiveMap, clsMap.enumMapNotification.edn_DocumentActivated, Nothing)
                     Case clsRMPane.enumTaskPanePage.tpp_Dashboard
                         o_G.RMPane.ActivePage = e_ActivePage
                 End Select
@@ -1340,7 +1340,7 @@ Module Ribbon
         ' from b_SuspendState.
         Dim b_Success As Boolean = False
         If o_Map IsNot Nothing AndAlso
-        f_IsSavedMap(o_G.Maps.ActiveMap.Document) AndAlso
+        f_IsSavedMap(o_G.Maps.ActiveMap.Document, True) AndAlso
         o_Map.HasUnpublishedEdits Then
             Dim sourced As String = o_Map.Document.FullName
             If Not b_Preauthorised Then
@@ -1481,19 +1481,19 @@ Module Ribbon
 
     Private Sub p_CmdConfigureResources_Click() Handles m_CmdConfigureResources.Click
         If f_HasValidLicense(True) Then
-            o_G.AssetDictionaries(clsAssetDictionaries.enumAssetDictionaryType.adt_Resources).Edit()
+            o_G.AssetDictionaries.Item(clsAssetDictionaries.enumAssetDictionaryType.adt_Resources).Edit()
         End If
     End Sub
 
     Private Sub p_CmdConfigureContexts_Click() Handles m_CmdConfigureContexts.Click
         If f_HasValidLicense(True) Then
-            o_G.AssetDictionaries(clsAssetDictionaries.enumAssetDictionaryType.adt_Contexts).Edit()
+            o_G.AssetDictionaries.Item(clsAssetDictionaries.enumAssetDictionaryType.adt_Contexts).Edit()
         End If
     End Sub
 
     Private Sub p_CmdConfigureAreas_Click() Handles m_CmdConfigureAreas.Click
         If f_HasValidLicense(True) Then
-            o_G.AssetDictionaries(clsAssetDictionaries.enumAssetDictionaryType.adt_Areas).Edit()
+            o_G.AssetDictionaries.Item(clsAssetDictionaries.enumAssetDictionaryType.adt_Areas).Edit()
         End If
     End Sub
 
@@ -1621,7 +1621,7 @@ Module Ribbon
 
     Private Sub p_CmdDebug1_Click() Handles m_CmdDebug1.Click
         Dim r As New Text.StringBuilder
-        o_G.SourceDocs.Dump(r)
+        o_G.SourceDocs.Dump(r, False)
         p_DumpToHTML(r, "o_G.SourceDocs")
         r.Clear()
         r = Nothing

@@ -45,7 +45,7 @@ Friend Class clsAssetDictionaries
     ''' Reports whether the dictionary already exists without creating it. Item would create it,
     ''' load its file and maybe import from maps.
     ''' </summary>
-    Friend ReadOnly Property Has(ByVal e_Type As enumAssetDictionaryType) As Boolean
+    Default Friend ReadOnly Property Has(ByVal e_Type As enumAssetDictionaryType) As Boolean
         Get
             Dim b_Returned As Boolean = False
             Select Case e_Type

@@ -21,18 +21,18 @@ Friend Class clsAssets
         Return Me.o__VCOAssets.ContainsKey(i_AssetID)
     End Function
 
-    Default Friend ReadOnly Property Asset(ByVal i_AssetID As Integer) As clsAsset
+    Default Friend ReadOnly Property Item(ByVal i_AssetID As Integer) As clsAsset
         Get
-            Asset = Nothing
+            Item = Nothing
             If Me.HasAsset(i_AssetID) Then
-                Asset = Me.o__VCOAssets.Item(i_AssetID)
+                Item = Me.o__VCOAssets.Item(i_AssetID)
             End If
         End Get
     End Property
 
-    Default Friend ReadOnly Property Asset(ByVal e_Type As clsAsset.enumType, ByVal e_Format As clsAsset.enumFormat, ByVal s_Value As String) As clsAsset
+    Default Friend ReadOnly Property Item(ByVal e_Type As clsAsset.enumType, ByVal e_Format As clsAsset.enumFormat, ByVal s_Value As String) As clsAsset
         Get
-            Return Me.Asset(Me.GetAssetID(e_Type, e_Format, s_Value))
+            Return Me.Item(Me.GetAssetID(e_Type, e_Format, s_Value))
         End Get
     End Property
 
@@ -86,10 +86,10 @@ Friend Class clsAssets
         'note the TpmAssets lookup constant has not yet been applied to asset words. 
 
         Dim i_AssetID As Integer = Me.GetAssetID(e_Type, e_Format, s_Value)
-        Dim o_Asset As clsAsset = Me.Asset(i_AssetID)
+        Dim o_Asset As clsAsset = Me.Item(i_AssetID)
         If o_Asset Is Nothing Then 'we may encounter asset duplicates from multiple maps, or even how Documents
             Me.o__VCOAssets.Add(i_AssetID, New clsAsset(i_AssetID, e_Type, b_Inheritable, e_Format, s_Value))
-            o_Asset = Me.Asset(i_AssetID)
+            o_Asset = Me.Item(i_AssetID)
         End If
 
         With o_Asset

@@ -179,7 +179,7 @@ Friend Class clsMapQuery
                 Me.o__RootDoc = ConnectFunctions.o_G.SourceDocs.Subscribe(ConnectFunctions.o_G.Options.SessionID, s_DocumentFullName, clsDocLink.enumDocLinkAction.dla_LoadAll, False)
             Else
                 'synchronise asset/tag database with latest complementary asset changes
-                Me.o__RootDoc = ConnectFunctions.o_G.SourceDocs.Item(s_DocumentFullName)
+                Me.o__RootDoc = ConnectFunctions.o_G.SourceDocs(s_DocumentFullName)
                 Me.o__RootDoc.IsReloadRequired(False) = True
                 ConnectFunctions.o_G.SourceDocs.Subscribe(ConnectFunctions.o_G.Options.SessionID, s_DocumentFullName, clsDocLink.enumDocLinkAction.dla_ReloadAll, False)
             End If 'If o_G.SourceDocs.IsLoaded(s_DocumentFullName) = False Then
@@ -199,7 +199,7 @@ Friend Class clsMapQuery
                 End If
                 o_Transaction.Destroy()
                 ConnectFunctions.o_G.RMPane.TreeViewControl.EndUpdate() 'resume treeview updates
-                If ConnectFunctions.o_G.Maps.Item(Me.m__QueryDocument, False).DashDestination = Utilities.enumDashDestination.dde_Taskpane Then
+                If ConnectFunctions.o_G.Maps(Me.m__QueryDocument, False).DashDestination = Utilities.enumDashDestination.dde_Taskpane Then
                     ConnectFunctions.o_G.RMPane.TreeViewTitle = Commons.f_CleanTopicText(Me.m__QueryDocument.CentralTopic.Text)
                     ConnectFunctions.o_G.RMPane.RefreshableMap = ConnectFunctions.o_G.Maps(Me.m__QueryDocument, False)
                 End If

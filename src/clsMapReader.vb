@@ -783,7 +783,7 @@ Friend Class clsMapReader
 										s_AttrValue = o__XmlReader.GetAttribute(T_XmlAN_OIdRef)
 										If s_AttrValue IsNot Nothing Then
 											Try
-												CType(col_VCOWrapperStack.Peek, clsVCOWrapper).Connection(i_ConnectionIndex) = New Guid(Convert.FromBase64String(s_AttrValue))
+												CType(col_VCOWrapperStack.Peek, clsVCOWrapper).ConnectionGuid(i_ConnectionIndex) = New Guid(Convert.FromBase64String(s_AttrValue))
 											Catch ex_GUIDConvert As Exception
 												ErrorLog = ex_GUIDConvert.ToString
 											End Try

@@ -275,7 +275,7 @@ Friend Class clsOptions
 			' every read, so a licence entered later is picked up without restarting.
 			Static t_State As TriState = TriState.UseDefault
 			If t_State <> TriState.True Then
-				If License(-1) Then 	                                  '10.0.6 changed to protect against trial if not configured.
+				If License.HasUsableLicense(-1) Then 	                                  '10.0.6 changed to protect against trial if not configured.
 					t_State = TriState.True
 				Else
 					t_State = TriState.False
@@ -887,7 +887,7 @@ Friend Class clsOptions
 		sb_Dump.AppendLine(f_OptionLine(   "Options.IsLicensed", IsLicensed.ToString))
 		sb_Dump.AppendLine(f_OptionLine(   "Options.License.ExpiryDate", License.ExpiryDate.ToString))
 		sb_Dump.AppendLine(f_OptionLine(   "Options.License.HasFormatError", License.HasFormatError.ToString))
-		sb_Dump.AppendLine(f_OptionLine(   "Options.License.HasUsableLicense", License(-1).ToString))
+		sb_Dump.AppendLine(f_OptionLine(   "Options.License.HasUsableLicense", License.HasUsableLicense(-1).ToString))
 		sb_Dump.AppendLine(f_OptionLine(   "Options.License.InboundProduct", License.InboundProduct.ToString))
 		sb_Dump.AppendLine(f_OptionLine(   "Options.License.KeyRole", License.KeyRole.ToString))
 		sb_Dump.AppendLine(f_OptionLine(   "Options.License.KeyRoleAsString", License.KeyRoleAsString.ToString))

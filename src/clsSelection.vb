@@ -45,8 +45,8 @@ Friend Class clsSelection
 
     ' Activating a document also resets the cache, because the cached answers belong to the
     ' previous selection.
-    Case clsMap.enumMapNotification.cmnSelectionChanged, _
-         clsMap.enumMapNotification.cmnDocumentActivating
+    Case clsMap.enumMapNotification.edn_SelectionModified, _
+         clsMap.enumMapNotification.edn_DocumentActivated
 
       ' The selection has changed
       ' Clear cached values

@@ -288,7 +288,7 @@ Friend Class clsSourceDoc
 
           Case enumDocumentType.edt_LocalMap
             If m__SourceMap IsNot Nothing Then
-              b__IsReloadRequired = o_G.Maps(m__SourceMap, True).IsReloadRequired(True)
+              b__IsReloadRequired = o_G.Maps(m__SourceMap, True).HasUnscannedChanges(True)
             Else
               b__IsReloadRequired = True
               ' For a map not open in the application, a reload is needed unless the file has not

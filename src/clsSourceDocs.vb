@@ -122,7 +122,7 @@ Friend Class clsSourceDocs
   ''' </summary>
   Friend Sub Unsubscribe(i_SubscriberID As Integer)
     For Each oSD As KeyValuePair(Of String, clsSourceDoc) In o__SourceDocs
-      If oSD.Value.IsSubscribed(i_SubscriberID) Then
+      If oSD.Value.HasSubscriber(i_SubscriberID) Then
         Call oSD.Value.RemoveSubscriber(i_SubscriberID)
         If Not oSD.Value.HasSubscribers Then b__CleanupRequired = True
       End If

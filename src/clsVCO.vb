@@ -1,4 +1,4 @@
-Imports ResultsManager3.clsAsset
+Imports enumType = ResultsManager3.clsAsset.enumType, enumFormat = ResultsManager3.clsAsset.enumFormat, enumRole = ResultsManager3.clsAsset.enumRole
 
 Friend Class clsVCO
     Private Const T_DefText As String = ""
@@ -122,7 +122,7 @@ Friend Class clsVCO
             ' unset); the result is then cached.
             If o__SourceDoc Is Nothing AndAlso i__SourceDocID <> Nothing Then
                 '### Note: This can't be in a Sub New() because Connection is not known at that time.
-                o__SourceDoc = ConnectFunctions.o_G.SourceDocs.Item(i__SourceDocID)
+                o__SourceDoc = ConnectFunctions.o_G.SourceDocs(i__SourceDocID)
             End If
 
             Return o__SourceDoc

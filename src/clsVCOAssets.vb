@@ -257,12 +257,12 @@ Friend Class clsVCOAssets
     ''' Example: with (5, main) then (7, planned), setting obj(asr_None, UseDefault) = 9 turns
     ''' the first entry into (9, main).
     ''' </summary>
-    Default Friend Property ItemID(ByVal e_Role As clsAsset.enumRole, ByVal b_Raw As TriState) As Integer
+    Default Friend Property Item(ByVal e_Role As clsAsset.enumRole, ByVal b_Raw As TriState) As Integer
         Get
-            ItemID = 0
+            Item = 0
             Dim o_VCOAsset As clsVCOAsset = Me.GetItem(e_Role, b_Raw)
             If o_VCOAsset IsNot Nothing Then
-                ItemID = o_VCOAsset.ID
+                Item = o_VCOAsset.ID
             End If
         End Get
         Set(value As Integer)

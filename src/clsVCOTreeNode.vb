@@ -220,7 +220,7 @@ Friend Class clsVCOTreeNode
     '             If VCO is not defined in our list of sub nodes then Nothing is returned
     ' Notes     : 
     ' ###################################################
-    Default Friend ReadOnly Property SubNode(ByVal o_VCO As clsVCO) As clsVCOTreeNode
+    Default Friend ReadOnly Property Item(ByVal o_VCO As clsVCO) As clsVCOTreeNode
         Get
             Dim o_Node As clsVCOTreeNode = Nothing
             If (Not o_VCO Is Nothing) Then
@@ -546,7 +546,7 @@ Friend Class clsVCOTreeNode
                                         Case My.Resources.T_AssetNameAreas.Trim.ToUpper, _
                                              My.Resources.T_AssetNameContexts.Trim.ToUpper
 
-                                            Dim o_ThisMap As Commons.Map = ConnectFunctions.o_G.Maps(m_ChildTopic.Document, False)
+                                            Dim o_ThisMap As clsMap = ConnectFunctions.o_G.Maps(m_ChildTopic.Document, False)
                                             Dim b_MarkerExists As Boolean = o_ThisMap.HasMarkers()
                                             Dim s_AssetName As String = o_Asset.Name.Trim
                                             ' The marker name gets the same role adjustment as the

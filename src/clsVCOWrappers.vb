@@ -30,7 +30,7 @@ Friend Class clsVCOWrappers
     ''' Looks up without creating the dictionary. Returns Nothing for an unknown Guid or before
     ''' anything has been added.
     ''' </summary>
-    Default Friend ReadOnly Property Wrapper(ByVal s_Guid As Guid) As clsVCOWrapper
+    Default Friend ReadOnly Property Item(ByVal s_Guid As Guid) As clsVCOWrapper
         Get
             Dim o_Wrapper As clsVCOWrapper = Nothing
             If Not o__Wrappers Is Nothing Then
@@ -49,7 +49,7 @@ Friend Class clsVCOWrappers
                         ByVal o_Wrapper As clsVCOWrapper) As clsVCOWrapper
 
         ' Adds a new clsWrapper object to the collection.
-        Dim o_Wrp As clsVCOWrapper = Me.Wrapper(s_Guid)
+        Dim o_Wrp As clsVCOWrapper = Me.Item(s_Guid)
         If o_Wrp Is Nothing Then
             Me.Wrappers.Add(s_Guid, o_Wrapper)
             o_Wrp = Me.Wrappers.Item(s_Guid)
@@ -196,7 +196,7 @@ Friend Class clsVCOWrappers
                             If o_Doc Is Nothing Then
                                 o_Doc = Commons.f_AcquireMMDocument(.VCO.GhostVCO.SourceDocPath, b_Existing)
                                 o_Map = ConnectFunctions.o_G.Maps(o_Doc, False)
-                                If Not o_Map Is Nothing Then o_Map.IsChangingContent = True
+                                If Not o_Map Is Nothing Then o_Map.HasUnscannedChanges(False) = True
                             End If
                             ' Save the change to the doc (and the VCO)
                             i_Changes = .PublishVCOEdits(b_Apply, o_Doc)

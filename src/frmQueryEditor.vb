@@ -705,7 +705,7 @@ Friend Class frmQueryEditor
         Dim o_Database As clsDatabase = ConnectFunctions.o_G.Database
         Dim o_MapQuery As clsMapQuery
 
-        s_TestQuery = o_Database.f_AssembleQuery(clsDatabase.enumQueryClass.QueryClassForTask, SelectText, WhereText, OrderbyText, AdvSQLText)
+        s_TestQuery = o_Database.f_AssembleQuery(clsDatabase.enumQueryClass.qcs_Test, SelectText, WhereText, OrderbyText, AdvSQLText)
 
         ' Runs the query and shows the results. It repeats with the query text edited in the
         ' results window until that text comes back unchanged. Edits made there never reach the
