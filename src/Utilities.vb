@@ -464,8 +464,8 @@ Module Utilities
    ''' and saved.
    ''' </summary>
    Friend Sub p_DumpToHTML(ByVal sb_Dump As Text.StringBuilder, ByVal s_Title As String)
+      Dim s_File As String = String.Join("_", s_Title.Split(IO.Path.GetInvalidFileNameChars)) & ".html"
       Try
-         Dim s_File As String = String.Join("_", s_Title.Split(IO.Path.GetInvalidFileNameChars)) & ".html"
          Dim s_Heading As String = System.Net.WebUtility.HtmlEncode(f_Format("%appname% %appbuild%: ") & s_Title)
          Dim sb_Page As New Text.StringBuilder
          sb_Page.AppendLine("<!DOCTYPE html>")
@@ -477,7 +477,8 @@ Module Utilities
          IO.File.WriteAllText(IO.Path.Combine(ConnectFunctions.o_G.TempFolder, s_File), sb_Page.ToString, Text.Encoding.UTF8)
          p_ShellExecute(ConnectFunctions.o_G.TempFolder & IO.Path.DirectorySeparatorChar, s_File)
       Catch ex As Exception
-         p_HandleError("In Utilities.p_DumpToHTML()", s_Title, ex)
+         ' The message names the page, which stays in the temporary folder if it could not be shown.
+         p_HandleError("In Utilities.p_DumpToHTML()", IO.Path.Combine(ConnectFunctions.o_G.TempFolder, s_File), ex)
       End Try
    End Sub
 

@@ -940,12 +940,12 @@ Friend Class clsVCOTreeNode
             Case "vco_priority".ToUpper
                 If (Me.VCO.HasPriority) Then
                     ' The derived priority is shifted down by one before lookup, so Priority 1
-                    ' gives index 0. The raw value below is passed unshifted.
+                    ' gives index 0. The raw value below is shifted the same way.
                     s_tvnImage = Utilities.f_PriorityIndexToName(Me.VCO.Priority - 1)
                 End If
             Case "vco_priority_raw".ToUpper
                 If (Me.VCO.HasPriorityRaw) Then
-                    s_tvnImage = Utilities.f_PriorityIndexToName(Me.VCO.PriorityRaw)
+                    s_tvnImage = Utilities.f_PriorityIndexToName(Me.VCO.PriorityRaw - 1)
                 End If
 
             Case "vco_dtstart".ToUpper

@@ -73,7 +73,7 @@ Partial Class HostForm
                 o_Item = o_Split
             Case MM.Control.ControlKind.Checkbox
                 ' The box shows only what UpdateState says; a click asks the add-in to change it.
-                Dim o_Box As New CheckBox With {.Text = s_Caption, .AutoCheck = False, .AutoSize = True, .BackColor = Color.Transparent}
+                Dim o_Box As New CheckBox With {.Text = s_Caption, .AutoCheck = False, .AutoSize = True}
                 AddHandler o_Box.Click, Sub() m_Command.RaiseClick()
                 o_Item = New ToolStripControlHost(o_Box)
             Case MM.Control.ControlKind.ComboBox

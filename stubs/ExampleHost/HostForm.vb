@@ -165,6 +165,7 @@ Partial Class HostForm
 
     Private Sub m__MapChanged_Fire(ByVal eventFlag As Integer, ByVal time As MM.MmEventTime, ByVal pSource As Object, ByRef pExtra As Object) Handles m__MapChanged.Fire
         b__TreeChanged = True
+        Console.WriteLine("TRACE event {0} {1} {2}", CType(eventFlag, MM.MmEventFlag), time, If(pSource Is Nothing, "-", pSource.GetType().Name))
     End Sub
 
     Private Sub m__SelectionChanged_Fire(ByVal eventFlag As Integer, ByVal time As MM.MmEventTime, ByVal pSource As Object, ByRef pExtra As Object) Handles m__SelectionChanged.Fire
@@ -219,8 +220,7 @@ Partial Class HostForm
             If s_FileName.Length = 0 Then
                 m_Document.Save()
             Else
-                ' Late bound: the document model's SaveAs(FileName) is still to come.
-                CObj(m_Document).SaveAs(s_FileName)
+                m_Document.SaveAs(s_FileName)
             End If
         Catch ex As Exception
             MessageBox.Show(Me, ex.Message, "Save", MessageBoxButtons.OK, MessageBoxIcon.Error)

@@ -617,9 +617,11 @@ Namespace Mindjet.MindManager.Interop
         End Property
 
         ''' <summary>
-        ''' The value set for this URI; throws when none is set.
+        ''' The value set for this URI; empty when none is set on a topic with a business type,
+        ''' throws when none is set on a topic without one.
         ''' </summary>
         Public Function GetCustomPropertyValue(ByVal Uri As String) As Object
+            If Not Values.ContainsKey(Uri) AndAlso m__Topic.BusinessTypeUriValue.Length > 0 Then Return String.Empty
             If Not Values.ContainsKey(Uri) Then Throw New ArgumentException("No custom property value for " & Uri)
             Return Values(Uri)
         End Function
