@@ -165,7 +165,6 @@ Partial Class HostForm
 
     Private Sub m__MapChanged_Fire(ByVal eventFlag As Integer, ByVal time As MM.MmEventTime, ByVal pSource As Object, ByRef pExtra As Object) Handles m__MapChanged.Fire
         b__TreeChanged = True
-        Console.WriteLine("TRACE event {0} {1} {2}", CType(eventFlag, MM.MmEventFlag), time, If(pSource Is Nothing, "-", pSource.GetType().Name))
     End Sub
 
     Private Sub m__SelectionChanged_Fire(ByVal eventFlag As Integer, ByVal time As MM.MmEventTime, ByVal pSource As Object, ByRef pExtra As Object) Handles m__SelectionChanged.Fire

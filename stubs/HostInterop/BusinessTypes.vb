@@ -23,7 +23,7 @@ Namespace Mindjet.MindManager.Interop
         End Property
 
         Public Function RegisterBusinessType(Uri As String, IconPath As String) As BusinessType
-            Dim m_Type As New BusinessType(Uri, IconPath)
+            Dim m_Type As New BusinessType(Uri)
             l__Types.Add(m_Type)
             Return m_Type
         End Function
@@ -42,13 +42,11 @@ Namespace Mindjet.MindManager.Interop
 
         Public Event Refresh(pDocument As Document, pTopic As Topic)
 
-        Friend Sub New(ByVal s_Uri As String, ByVal s_IconPath As String)
+        Friend Sub New(ByVal s_Uri As String)
             Uri = s_Uri
-            IconPath = s_IconPath
         End Sub
 
         Public ReadOnly Property Uri As String
-        Public ReadOnly Property IconPath As String
         Public Property ToolTip As String = ""
         Public Property DataContainerType As MmDataContainerType
 
@@ -136,25 +134,16 @@ Namespace Mindjet.MindManager.Interop
 
     End Class
 
+    ''' <summary>
+    ''' The stand-in shows no custom properties, so a definition is handed out and not kept.
+    ''' </summary>
     Public Class CustomPropertyDefinitionCollection
-        Implements IEnumerable
-
-        Private ReadOnly l__Definitions As New List(Of CustomPropertyDefinition)
 
         Friend Sub New()
         End Sub
 
         Public Function AddCustomPropertyDefinition(Uri As String, Caption As String) As CustomPropertyDefinition
-            Dim m_Definition As New CustomPropertyDefinition(Uri, Caption)
-            l__Definitions.Add(m_Definition)
-            Return m_Definition
-        End Function
-
-        ''' <summary>
-        ''' Host side: the definitions in the order they were added.
-        ''' </summary>
-        Public Function GetEnumerator() As IEnumerator Implements IEnumerable.GetEnumerator
-            Return l__Definitions.ToArray().GetEnumerator()
+            Return New CustomPropertyDefinition()
         End Function
 
     End Class
@@ -163,13 +152,9 @@ Namespace Mindjet.MindManager.Interop
 
         Private ReadOnly m__Format As New CustomPropertyFormat()
 
-        Friend Sub New(ByVal s_Uri As String, ByVal s_Caption As String)
-            Uri = s_Uri
-            Caption = s_Caption
+        Friend Sub New()
         End Sub
 
-        Public ReadOnly Property Uri As String
-        Public ReadOnly Property Caption As String
         Public Property Basic As Boolean
         Public Property [ReadOnly] As Boolean
 

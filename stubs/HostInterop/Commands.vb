@@ -11,7 +11,7 @@ Namespace Mindjet.MindManager.Interop
         End Sub
 
         Public Function Add(ProgId As String, Name As String) As Command
-            Dim m_Command As New Command(ProgId, Name)
+            Dim m_Command As New Command(Name)
             l__Commands.Add(m_Command)
             Return m_Command
         End Function
@@ -32,12 +32,13 @@ Namespace Mindjet.MindManager.Interop
         Public Event Click()
         Public Event UpdateState(ByRef pEnabled As Boolean, ByRef pChecked As Boolean)
 
-        Friend Sub New(ByVal s_ProgId As String, ByVal s_Name As String)
-            ProgId = s_ProgId
+        Friend Sub New(ByVal s_Name As String)
             Name = s_Name
         End Sub
 
-        Public ReadOnly Property ProgId As String
+        ''' <summary>
+        ''' Host side: the name the add-in gave the command.
+        ''' </summary>
         Public ReadOnly Property Name As String
         Public Property Caption As String = ""
         Public Property Tooltip As String = ""

@@ -103,7 +103,7 @@ Namespace Mindjet.MindManager.Interop
         End Function
 
         Public Function Add(Index As Integer, Caption As String, Uri As String, CollapsedImagePath As String) As RibbonGroup
-            Dim m_Group As New RibbonGroup(Me, Caption, Uri, CollapsedImagePath)
+            Dim m_Group As New RibbonGroup(Me, Caption, Uri)
             p_InsertAt(l__Groups, Index, m_Group)
             Return m_Group
         End Function
@@ -126,16 +126,14 @@ Namespace Mindjet.MindManager.Interop
         Private ReadOnly m__Parent As RibbonGroups
         Private ReadOnly m__Controls As New Controls()
 
-        Friend Sub New(ByVal m_Parent As RibbonGroups, ByVal s_Caption As String, ByVal s_Uri As String, ByVal s_CollapsedImagePath As String)
+        Friend Sub New(ByVal m_Parent As RibbonGroups, ByVal s_Caption As String, ByVal s_Uri As String)
             m__Parent = m_Parent
             DisplayName = s_Caption
             Uri = s_Uri
-            CollapsedImagePath = s_CollapsedImagePath
         End Sub
 
         Public ReadOnly Property DisplayName As String
         Public ReadOnly Property Uri As String
-        Public ReadOnly Property CollapsedImagePath As String
 
         Public ReadOnly Property GroupControls As Controls
             Get

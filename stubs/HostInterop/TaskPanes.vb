@@ -6,6 +6,7 @@ Namespace Mindjet.MindManager.Interop
     Public Class TaskPanes
 
         Private ReadOnly l__Panes As New List(Of TaskPane)
+        Private m__ActivePane As TaskPane = Nothing
 
         Friend Sub New()
         End Sub
@@ -26,7 +27,7 @@ Namespace Mindjet.MindManager.Interop
         ''' A new pane is shown and becomes the active one.
         ''' </summary>
         Public Function Add(hWnd As Integer, IconPath As String, Caption As String, TabCaption As String) As TaskPane
-            Dim m_Pane As New TaskPane(Me, hWnd, IconPath, Caption, TabCaption)
+            Dim m_Pane As New TaskPane(Me, hWnd, Caption, TabCaption)
             l__Panes.Add(m_Pane)
             m_Pane.Activate()
             Return m_Pane
@@ -36,10 +37,24 @@ Namespace Mindjet.MindManager.Interop
         ''' Host side: the pane in front, or Nothing.
         ''' </summary>
         Public Property ActivePane As TaskPane
+            Get
+                Return m__ActivePane
+            End Get
+            Friend Set(value As TaskPane)
+                m__ActivePane = value
+            End Set
+        End Property
+
+        ''' <summary>
+        ''' When the active pane is hidden or deleted, another visible pane comes to the front.
+        ''' </summary>
+        Friend Sub p_PaneHidden(ByVal m_Pane As TaskPane)
+            If m__ActivePane Is m_Pane Then m__ActivePane = l__Panes.Find(Function(m_Other) m_Other IsNot m_Pane AndAlso m_Other.Visible)
+        End Sub
 
         Friend Sub Remove(ByVal m_Pane As TaskPane)
             l__Panes.Remove(m_Pane)
-            If ActivePane Is m_Pane Then ActivePane = l__Panes.Find(Function(m_Other) m_Other.Visible)
+            p_PaneHidden(m_Pane)
         End Sub
 
     End Class
@@ -49,17 +64,15 @@ Namespace Mindjet.MindManager.Interop
         Private ReadOnly m__Parent As TaskPanes
         Private b__Visible As Boolean = False
 
-        Friend Sub New(ByVal m_Parent As TaskPanes, ByVal i_HWnd As Integer, ByVal s_IconPath As String, ByVal s_Caption As String, ByVal s_TabCaption As String)
+        Friend Sub New(ByVal m_Parent As TaskPanes, ByVal i_HWnd As Integer, ByVal s_Caption As String, ByVal s_TabCaption As String)
             m__Parent = m_Parent
             hWnd = i_HWnd
-            IconPath = s_IconPath
             Caption = s_Caption
             TabCaption = s_TabCaption
         End Sub
 
         Public ReadOnly Property Caption As String
         Public ReadOnly Property TabCaption As String
-        Public ReadOnly Property IconPath As String
 
         ''' <summary>
         ''' The handle of the add-in's window the pane shows.
@@ -74,8 +87,8 @@ Namespace Mindjet.MindManager.Interop
                 b__Visible = value
                 If value Then
                     If m__Parent.ActivePane Is Nothing Then m__Parent.ActivePane = Me
-                ElseIf m__Parent.ActivePane Is Me Then
-                    m__Parent.ActivePane = Nothing
+                Else
+                    m__Parent.p_PaneHidden(Me)
                 End If
             End Set
         End Property
