@@ -548,8 +548,9 @@ Module Commons
       For Each s_OuterDir As String In a_OuterDirs
          For Each s_InnerDir As String In a_InnerDirs
             ' Each outer folder is combined with each inner subfolder. With only "" listed, just
-            ' the folder itself is tested.
-            s_Path = Path.Combine(s_OuterDir, s_InnerDir)
+            ' the folder itself is tested. The folder ends in a separator, as p_ShellExecute and
+            ' p_OpenCHM append the file name to it.
+            s_Path = Path.Combine(s_OuterDir, s_InnerDir).TrimEnd(Path.DirectorySeparatorChar) & Path.DirectorySeparatorChar
             b_FoundFile = File.Exists(Path.Combine(s_Path, s_File))
             If b_FoundFile Then Exit For
          Next

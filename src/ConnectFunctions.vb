@@ -317,9 +317,9 @@ Module ConnectFunctions
 
                                         ' Write replaces the whole list. An empty s_Arg1 clears
                                         ' the dictionary. Names are trimmed and blanks dropped,
-                                        ' but repeated names are kept.
-                                        o_D.Names.Clear()
-                                        o_D.Names.AddRange(o_List.ToArray())
+                                        ' and repeated names are dropped by Add.
+                                        o_D.Clear()
+                                        o_List.ForEach(AddressOf o_D.Add)
                                         ' This only flags the dictionaries for saving. Nothing is
                                         ' written to disk here.
                                         o_G.AssetDictionaries.ScheduleForSave = True
@@ -337,7 +337,7 @@ Module ConnectFunctions
                                         ' OK is returned only when at least one new name was
                                         ' added. Blank names and names already present leave this
                                         ' error text.
-                                        f_CommandLine = T_CmdLine_UnknownArg
+                                        f_CommandLine = String.Format(T_CmdLine_UnknownArg, s_Arg1)
                                         If s_Arg1.Length > 0 Then
                                             s_Arg1 = s_Arg1.Replace(s_Separator, vbLf)
 
@@ -346,7 +346,7 @@ Module ConnectFunctions
                                             For Each s_Name As String In a_List
                                                 s_Name = s_Name.Trim()
                                                 If s_Name.Length > 0 AndAlso Not o_D.HasName(s_Name) Then
-                                                    o_D.Names.Add(s_Name)
+                                                    o_D.Add(s_Name)
                                                     o_G.AssetDictionaries.ScheduleForSave = True
 
                                                     f_CommandLine = T_CmdLine_OK

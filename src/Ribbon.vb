@@ -1200,7 +1200,7 @@ Module Ribbon
         End If
     End Sub
 
-    Private Sub p_CmdQueryRefreshAll_UpdateState(ByRef b_Enabled As Boolean, ByRef b_Checked As Boolean) Handles m_CmdQueryRefreshAll.UpdateState
+    Private Sub p_CmdQueryRefreshAll_UpdateState(ByRef b_Enabled As Boolean, ByRef b_Checked As Boolean) Handles m_CmdQueryRefreshAll.UpdateState, m_CmdQueryRefresh.UpdateState
         b_Enabled = False
         If o_G.Maps.HasActiveMap Then
             b_Enabled = o_G.Maps.ActiveMap.Selection.CanRefreshAllQueries
@@ -1209,7 +1209,7 @@ Module Ribbon
 
     End Sub
 
-    Private Sub p_CmdQueryRefreshAll_Click() Handles m_CmdQueryRefreshAll.Click
+    Private Sub p_CmdQueryRefreshAll_Click() Handles m_CmdQueryRefreshAll.Click, m_CmdQueryRefresh.Click
         If f_HasValidLicense(True) _
         AndAlso o_G.Maps.ActiveMap IsNot Nothing _
         AndAlso o_G.Maps.ActiveMap.Selection.CanRefreshAllQueries _
@@ -1340,7 +1340,7 @@ Module Ribbon
         ' from b_SuspendState.
         Dim b_Success As Boolean = False
         If o_Map IsNot Nothing AndAlso
-        f_IsSavedMap(o_G.Maps.ActiveMap.Document, True) AndAlso
+        f_IsSavedMap(o_Map.Document, True) AndAlso
         o_Map.HasUnpublishedEdits Then
             Dim sourced As String = o_Map.Document.FullName
             If Not b_Preauthorised Then
@@ -1374,8 +1374,9 @@ Module Ribbon
 
     Private Sub p_CmdDestination_UpdateState(ByRef b_Enabled As Boolean, ByRef b_Checked As Boolean) Handles m_CmdDestination.UpdateState
         ' e_State remembers the destination last pushed into the combo, so the combo's selection
-        ' is rewritten only when the destination changes. Starting at dde_None makes the first
-        ' refresh always write it. With no active map the combo shows dde_ThisMap.
+        ' is rewritten only when the destination changes, or when the combo shows nothing (a combo
+        ' built again after a reconnect, while e_State lives on). With no active map the combo
+        ' shows dde_ThisMap.
         Static e_State As enumDashDestination = enumDashDestination.dde_None
         Dim e_Destination As enumDashDestination
 
@@ -1390,7 +1391,7 @@ Module Ribbon
         Else
             e_Destination = enumDashDestination.dde_ThisMap
         End If
-        If e_state <> e_Destination Then
+        If e_state <> e_Destination OrElse m_CboDestination.CurrentSelection < 1 Then
             e_State = e_Destination
             m_CboDestination.CurrentSelection = _
                 m_CboDestination.FindItem(f_DashDestinationToString(e_State))
@@ -1469,7 +1470,7 @@ Module Ribbon
                 , MsgBoxStyle.Question Or MsgBoxStyle.OkCancel _
                 , My.Resources.T_AppNameShort) _
                 = MsgBoxResult.Ok Then
-                Dim b_HasMarkers As Boolean = o_G.Maps.ActiveMap.HasMarkers
+                Dim b_HasMarkers As Boolean = o_G.Maps.ActiveMap.HasMarkers(True)
             End If
         End If
     End Sub
@@ -1573,6 +1574,8 @@ Module Ribbon
         If (s_File.Length > 0) AndAlso Not (f_FindFile(s_Application, s_File)) Then
             s_Application = ""
             s_File = ""
+            ' The page address that replaces a missing file goes to the shell.
+            b_CHM = False : b_MMAP = False
         End If
         If (s_Application & s_File).Length = 0 Then
             s_Application = s_URL.Trim
@@ -1706,7 +1709,7 @@ Module Ribbon
         r.Clear()
         r = Nothing
         ' Messages are cleared after each dump, so the next dump shows only newer ones.
-        o_G.Diagnostic.Reset()
+        o_G.Diagnostic.Reset(True)
     End Sub
 
     Private Sub p_CmdDebug8_UpdateState(ByRef b_Enabled As Boolean, ByRef b_Checked As Boolean) Handles m_CmdDebug8.UpdateState

@@ -13,8 +13,10 @@ Friend Class clsDiagnostic
         s__Messages = Nothing
     End Sub
 
-    Friend Sub Reset()
+    Friend Sub Reset(Optional ByVal b_KeepLogging As Boolean = False)
         If s__Messages IsNot Nothing Then s__Messages.Clear()
+        ' Debug7 keeps the logging switches on, so its next dump shows the newer messages.
+        If b_KeepLogging Then Return
         b__Events = False
         b__Hyperlinks = False
         b__MapReader = False

@@ -257,9 +257,10 @@ Friend Class clsMap
         End Set
     End Property
 
-    Friend Function HasMarkers() As Boolean
-        ' Only success is cached, so a failed marker setup is tried again on the next call.
-        If b__HasMarkers = False Then
+    Friend Function HasMarkers(Optional ByVal b_Repair As Boolean = False) As Boolean
+        ' Only success is cached, so a failed marker setup is tried again on the next call. A
+        ' repair (the Add Markers command) runs the setup again regardless.
+        If b__HasMarkers = False Or b_Repair Then
             b__HasMarkers = f_CreateMarkers()
         End If
 

@@ -43,10 +43,10 @@ Friend Class clsSelection
 
     Select Case e_Notification
 
-    ' Activating a document also resets the cache, because the cached answers belong to the
-    ' previous selection.
+    ' Activating a document or editing a topic also resets the cache, because the cached answers
+    ' belong to the previous selection or to the topics' previous data.
     Case clsMap.enumMapNotification.edn_SelectionModified, _
-         clsMap.enumMapNotification.edn_DocumentActivated
+         clsMap.enumMapNotification.edn_DocumentActivated, clsMap.enumMapNotification.edn_DataModified
 
       ' The selection has changed
       ' Clear cached values

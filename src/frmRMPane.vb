@@ -1083,11 +1083,11 @@ Partial Friend Class frmRMPane
                 End Select
 
 
-                ' No explicit write happens here. Setting Value and Checked raises
-                ' dtpStartDate.ValueChanged, and p_WriteStartDate then stores the date on the
-                ' topics.
-                dtpStartDate.Value = d_StartDate
+                ' No explicit write happens here. The box is ticked first, so that setting Value
+                ' raises dtpStartDate.ValueChanged with a checked picker, and p_WriteStartDate
+                ' then stores the date on the topics.
                 dtpStartDate.Checked = True
+                dtpStartDate.Value = d_StartDate
 
             End If
         End If
@@ -2136,7 +2136,7 @@ Partial Friend Class frmRMPane
                                     Commons.p_StripRM2Categories(m_Topic, False, "@")
                                 End If
 
-                                If m_Topic.TextLabels.Count > 0 Then
+                                If m_Topic.TextLabels.Count > 0 AndAlso ContextsGroup IsNot Nothing Then
                                     For Each o_Marker As Mindjet.MindManager.Interop.MapMarker In ContextsGroup
                                         s_Context = o_Marker.Label.Trim
                                         If s_Context.Length > 0 Then
@@ -2460,7 +2460,7 @@ Partial Friend Class frmRMPane
                                     Commons.p_StripRM2Categories(m_Topic, False, "^")
                                 End If
 
-                                If m_Topic.TextLabels.Count > 0 Then
+                                If m_Topic.TextLabels.Count > 0 AndAlso AreasGroup IsNot Nothing Then
                                     For Each o_Marker As Mindjet.MindManager.Interop.MapMarker In AreasGroup
                                         s_Area = o_Marker.Label.Trim
                                         If s_Area.Length > 0 Then

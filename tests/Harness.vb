@@ -73,6 +73,10 @@ Public Class Dialogs
 
     ''' <summary>Clicks the button that gives this result, as a user would.</summary>
     Public Shared Sub Press(ByVal o_Form As Form, ByVal e_Result As DialogResult)
+        ' By the caption first: Mono's Yes/No/Cancel box gives its No button the Cancel result.
+        For Each b As Button In Buttons(o_Form)
+            If b.Text.Replace("&", "") = e_Result.ToString() AndAlso b.Visible Then b.PerformClick() : Return
+        Next
         For Each b As Button In Buttons(o_Form)
             If b.DialogResult = e_Result AndAlso b.Visible Then b.PerformClick() : Return
         Next
@@ -89,15 +93,16 @@ Public Class Dialogs
     End Function
 
     Private Sub o_Timer_Tick(ByVal sender As Object, ByVal e As EventArgs) Handles o_Timer.Tick
-        For Each f As Form In System.Windows.Forms.Application.OpenForms.Cast(Of Form).ToList()
+        Dim l_Open = System.Windows.Forms.Application.OpenForms.Cast(Of Form).ToList()
+        ' A form that closed may be shown again: it is answered again then.
+        l_Handled.RemoveWhere(Function(f) Not f.Visible OrElse Not l_Open.Contains(f))
+        For Each f As Form In l_Open
             If f.Modal AndAlso f.Visible AndAlso Not l_Handled.Contains(f) Then
                 l_Handled.Add(f)
                 Seen.Add(TextOf(f))
-                If Answers.Count > 0 Then
-                    Answers.Dequeue()(f)
-                Else
-                    Press(f, DefaultAnswer)
-                End If
+                Dim a_Answer As Action(Of Form) = If(Answers.Count > 0, Answers.Dequeue(), Sub(x) Press(x, DefaultAnswer))
+                ' Posted, so that the timer goes on answering a window the answer itself opens.
+                f.BeginInvoke(New MethodInvoker(Sub() a_Answer(f)))
                 Return
             End If
         Next
@@ -161,7 +166,17 @@ Public Class Host
     ''' <summary>The command whose caption is the given resource text, as formatted by the add-in.</summary>
     Public Function Cmd(ByVal s_Caption As String) As Command
         Dim s As String = ResultsManager3.Commons.f_Format(s_Caption)
-        For Each c As Command In App.Commands
+        ' The ribbon's commands first: a context-menu command may carry the same caption.
+        Dim l As New List(Of Command)
+        For Each t As RibbonTab In App.Ribbon.Tabs
+            For Each g As RibbonGroup In t.Groups
+                For Each o As Mindjet.MindManager.Interop.Control In g.GroupControls
+                    l.Add(o.Command)
+                Next
+            Next
+        Next
+        l.AddRange(App.Commands.Cast(Of Command))
+        For Each c As Command In l.Where(Function(x) x IsNot Nothing)
             If c.Caption = s OrElse ResultsManager3.Ribbon.f_CropShortcut(c.Caption) = ResultsManager3.Ribbon.f_CropShortcut(s) Then Return c
         Next
         Throw New Exception("No command " & s)
