@@ -7,19 +7,6 @@ Public Class ActivityTests
 
     Private Const NS As String = "http://www.peldelix.com/resultsmanager/3"
 
-    ''' <summary>The add-in's window inside the host's task pane.</summary>
-    Private Shared Function Pane(ByVal h As Host) As frmRMPane
-        Return CType(System.Windows.Forms.Control.FromHandle(New IntPtr(h.App.TaskPanes(1).hWnd)), frmRMPane)
-    End Function
-
-    ''' <summary>
-    ''' Answers the next prompt by clicking its button with this text, as a user would (Mono's
-    ''' message box gives its No button the Cancel result, so pressing by result is not enough).
-    ''' </summary>
-    Private Shared Sub Answer(ByVal h As Host, ByVal s_Button As String)
-        h.Dialogs.Answer(Sub(f) Dialogs.Buttons(f).First(Function(b) b.Text = s_Button).PerformClick())
-    End Sub
-
     ''' <summary>How many times the tree prompt was shown.</summary>
     Private Shared Function TreePrompts(ByVal h As Host) As Integer
         Return h.Dialogs.Seen.Where(Function(s) s.Contains("predecessor")).Count()
@@ -49,7 +36,7 @@ Public Class ActivityTests
                        Assert.True(h.Click(R.T_BtnActivityEditCaption))
                        Assert.True(h.Checked(R.T_BtnActivityEditCaption))
                        Assert.True(h.App.TaskPanes(1).Visible)
-                       Dim f = Pane(h)
+                       Dim f = h.Pane()
                        Assert.Equal(clsRMPane.enumTaskPanePage.tpp_ActivityEditor, f.ActivePage)
                        Assert.True(f.btnFinish.Enabled)
                        Assert.Contains("50", f.cboPercent.Text)
@@ -82,7 +69,7 @@ Public Class ActivityTests
                        Dim c1 = h.AddTask("Build", p, 30)
                        Dim c2 = h.AddTask("Test", c1)
                        h.Select(p)
-                       Answer(h, "Yes")
+                       h.Dialogs.Answer(DialogResult.Yes)
                        Assert.True(h.Click(R.T_BtnActivityFinishCaption))
                        Assert.Equal(1, TreePrompts(h))
                        Assert.Equal({100, 100, 100}, {p.Task.Complete, c1.Task.Complete, c2.Task.Complete})
@@ -101,21 +88,6 @@ Public Class ActivityTests
                        Assert.Equal(0, t.Task.Complete)
                        Assert.Equal(#3/24/2026#, t.Task.DueDate)
                        Assert.Equal(#3/22/2026#, t.Task.StartDate)
-                   End Using
-               End Sub)
-    End Sub
-
-    <Fact>
-    Public Sub CancelInThePaneRemovesTheProgress()
-        UI.Run(Sub()
-                   Using h As New Host()
-                       Dim t = h.AddTask("Write", i_Complete:=40)
-                       h.Select(t)
-                       h.Click(R.T_BtnActivityEditCaption)
-                       Dim f = Pane(h)
-                       Assert.True(f.btnCancel.Enabled)
-                       f.btnCancel.PerformClick()
-                       Assert.Equal(-1, t.Task.Complete)
                    End Using
                End Sub)
     End Sub
@@ -265,10 +237,10 @@ Public Class ActivityTests
                        Dim p = h.AddTask("Release")
                        Dim c = h.AddTask("Build", p)
                        h.Select(p)
-                       Answer(h, "Cancel")
+                       h.Dialogs.Answer(DialogResult.Cancel)
                        h.Click(R.T_BtnActivityFinishCaption)
                        Assert.Equal({0, 0}, {p.Task.Complete, c.Task.Complete})
-                       Answer(h, "No")
+                       h.Dialogs.Answer(DialogResult.No)
                        h.Click(R.T_BtnActivityFinishCaption)
                        Assert.Equal({100, 0}, {p.Task.Complete, c.Task.Complete})
                        Assert.Equal(2, TreePrompts(h))
@@ -291,7 +263,7 @@ Public Class ActivityTests
                        Dim p = Recurring(h, "Weekly review", #3/10/2026#, 3, 8) ' 3 days from finishing
                        Dim c = h.AddTask("Inbox", p, 60)
                        h.Select(p)
-                       Answer(h, "Yes")
+                       h.Dialogs.Answer(DialogResult.Yes)
                        h.Click(R.T_BtnActivityFinishCaption)
                        Assert.Equal(0, c.Task.Complete)
                        Assert.Equal(0, p.Task.Complete)

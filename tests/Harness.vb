@@ -37,6 +37,20 @@ Public Module UI
         If o_Error IsNot Nothing Then Throw New Exception(o_Error.Message, o_Error)
     End Sub
 
+    ''' <summary>The host raises a command: its state first, then the click when enabled.</summary>
+    Public Function Raise(ByVal c As Command, Optional ByRef b_Checked As Boolean = False) As Boolean
+        Dim b_Enabled As Boolean = True
+        c.RaiseUpdateState(b_Enabled, b_Checked)
+        If b_Enabled Then c.RaiseClick()
+        Return b_Enabled
+    End Function
+
+    ''' <summary>The user's left click on a tree node's label.</summary>
+    Public Sub ClickNode(ByVal tv As TreeView, ByVal n As TreeNode)
+        Dim b As Drawing.Rectangle = n.Bounds
+        GetType(System.Windows.Forms.Control).GetMethod("OnMouseClick", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(tv, New Object() {New MouseEventArgs(MouseButtons.Left, 1, b.X + b.Width \ 2, b.Y + b.Height \ 2, 0)})
+    End Sub
+
 End Module
 
 ''' <summary>
@@ -184,11 +198,12 @@ Public Class Host
 
     ''' <summary>Clicks a command as the host does, after asking its state as the host does.</summary>
     Public Function Click(ByVal s_Caption As String) As Boolean
-        Dim c As Command = Cmd(s_Caption)
-        Dim b_Enabled As Boolean = True, b_Checked As Boolean = False
-        c.RaiseUpdateState(b_Enabled, b_Checked)
-        If b_Enabled Then c.RaiseClick()
-        Return b_Enabled
+        Return Raise(Cmd(s_Caption))
+    End Function
+
+    ''' <summary>The add-in's window inside the host's active task pane.</summary>
+    Friend Function Pane() As ResultsManager3.frmRMPane
+        Return CType(System.Windows.Forms.Control.FromHandle(New IntPtr(App.TaskPanes.ActivePane.hWnd)), ResultsManager3.frmRMPane)
     End Function
 
     Public Function Checked(ByVal s_Caption As String) As Boolean

@@ -9,7 +9,7 @@ Public Class PaneTests
     Private Shared Function OpenPane(ByVal h As Host, ByVal m_Topic As Topic) As frmRMPane
         h.Select(m_Topic)
         Assert.True(h.Click(R.T_BtnActivityEditCaption))
-        Dim f As frmRMPane = Pane(h)
+        Dim f As frmRMPane = h.Pane()
         f.Show()
         Return f
     End Function
@@ -80,17 +80,6 @@ Public Class PaneTests
     Private Shared Sub Fire(ByVal o_Control As System.Windows.Forms.Control, ByVal s_On As String, ByVal e As EventArgs)
         o_Control.GetType().GetMethod(s_On, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance, Nothing, {e.GetType()}, Nothing).Invoke(o_Control, New Object() {e})
     End Sub
-
-    ''' <summary>The user's left click on a tree node's label.</summary>
-    Private Shared Sub ClickNode(ByVal tv As TreeView, ByVal n As TreeNode)
-        Dim b As Drawing.Rectangle = n.Bounds
-        Fire(tv, "OnMouseClick", New MouseEventArgs(MouseButtons.Left, 1, b.X + b.Width \ 2, b.Y + b.Height \ 2, 0))
-    End Sub
-
-    ''' <summary>The window the host's active task pane holds.</summary>
-    Private Shared Function Pane(ByVal h As Host) As frmRMPane
-        Return CType(System.Windows.Forms.Control.FromHandle(New IntPtr(h.App.TaskPanes.ActivePane.hWnd)), frmRMPane)
-    End Function
 
     ''' <summary>The user puts the caret at a position with an arrow key (its key-up is what the box hears).</summary>
     Private Shared Sub Caret(ByVal o_Text As TextBox, ByVal i_Position As Integer)
@@ -240,7 +229,7 @@ Public Class PaneTests
         UI.Run(Sub()
                    Using h As New Host()
                        DashboardMap(h)
-                       Dim f As frmRMPane = Pane(h)
+                       Dim f As frmRMPane = h.Pane()
                        f.Show()
                        Assert.Equal(clsRMPane.enumTaskPanePage.tpp_Dashboard, f.ActivePage)
                        Assert.Equal("Tasks", f.treeviewDash.Nodes(0).Text)
@@ -436,7 +425,7 @@ Public Class PaneTests
         UI.Run(Sub()
                    Using h As New Host()
                        DashboardMap(h)
-                       Dim f As frmRMPane = Pane(h)
+                       Dim f As frmRMPane = h.Pane()
                        f.Show()
                        h.Select(h.Central)
                        ClickNode(f.treeviewDash, f.treeviewDash.Nodes(0))

@@ -58,13 +58,6 @@ Public Class QueryTests
         Return Nothing
     End Function
 
-    ''' <summary>A user's left click on a tree node's label.</summary>
-    Private Shared Sub ClickNode(ByVal tv As TreeView, ByVal n As TreeNode)
-        Dim b As Drawing.Rectangle = n.Bounds
-        Dim e As New MouseEventArgs(MouseButtons.Left, 1, b.X + b.Width \ 2, b.Y + b.Height \ 2, 0)
-        GetType(System.Windows.Forms.Control).GetMethod("OnMouseClick", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(tv, New Object() {e})
-    End Sub
-
     ''' <summary>
     ''' Runs a user's steps on a modal form from its message loop, after the answering timer tick
     ''' has returned, so modal windows the steps open are answered too.
@@ -73,30 +66,12 @@ Public Class QueryTests
         f.BeginInvoke(a)
     End Sub
 
-    ''' <summary>The host raises a command: state first, then the click when enabled.</summary>
-    Private Shared Function Raise(ByVal c As Command, Optional ByRef b_Checked As Boolean = False) As Boolean
-        Dim b_Enabled As Boolean = True
-        c.RaiseUpdateState(b_Enabled, b_Checked)
-        If b_Enabled Then c.RaiseClick()
-        Return b_Enabled
-    End Function
-
     ''' <summary>A command of the query business type's topic menu, by caption.</summary>
     Private Shared Function TypeCmd(ByVal h As Host, ByVal s_Caption As String) As Command
         For Each c As Mindjet.MindManager.Interop.Control In h.App.BusinessTypeRegistry(1).ContextMenu
             If c.Command.Caption = f_Format(s_Caption) Then Return c.Command
         Next
         Throw New Exception("No menu command " & s_Caption)
-    End Function
-
-    ''' <summary>The ribbon's Edit Query button (topic menus have commands of the same caption).</summary>
-    Private Shared Function RibbonEdit(ByVal h As Host) As Command
-        For Each g As RibbonGroup In h.App.Ribbon.Tabs.Cast(Of RibbonTab).Single().Groups
-            For Each c As Mindjet.MindManager.Interop.Control In g.GroupControls
-                If c.Command IsNot Nothing AndAlso c.Command.Caption = f_Format(R.T_BtnQueryEditCaption) Then Return c.Command
-            Next
-        Next
-        Throw New Exception("No ribbon Edit")
     End Function
 
     Private Shared Function Nodes(ByVal c As TreeNodeCollection) As List(Of TreeNode)
@@ -251,7 +226,7 @@ Public Class QueryTests
                                             e.txtOrderby.Text = "vco_dtend"
                                             e.btnSave.PerformClick()
                                         End Sub)
-                       Assert.True(Raise(RibbonEdit(h)))
+                       Assert.True(Raise(h.Cmd(R.T_BtnQueryEditCaption)))
                        Assert.Equal("Plain", s_Shown)
                        Assert.Equal("Mine", t.Text)
                        Assert.Equal(BusinessTopics.T_btQuery, t.BusinessTopic.BusinessTypeUri)
@@ -280,7 +255,7 @@ Public Class QueryTests
                                             Next
                                             r.Close()
                                         End Sub)
-                       Raise(RibbonEdit(h))
+                       Raise(h.Cmd(R.T_BtnQueryEditCaption))
                        Assert.Contains("Local task", l)
                        Assert.Contains("Remote task", l)
                    End Using
@@ -512,7 +487,7 @@ Public Class QueryTests
                        h.Dialogs.Answer(DialogResult.OK)
                        h.Dialogs.Answer(DialogResult.OK)
                        h.Dialogs.Answer(DialogResult.No)
-                       Raise(RibbonEdit(h))
+                       Raise(h.Cmd(R.T_BtnQueryEditCaption))
                        Dim l As List(Of String) = h.Dialogs.Seen.Skip(n).ToList()
                        Assert.Contains("Query has no title", l(0))
                        Assert.Contains("Both standard and advanced", l(1))
