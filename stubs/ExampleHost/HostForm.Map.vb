@@ -60,7 +60,7 @@ Partial Class HostForm
     End Sub
 
     ''' <summary>
-    ''' The tree shows the map's primary selected topic.
+    ''' The tree shows the map's primary selected topic, and the other selected ones highlighted.
     ''' </summary>
     Private Sub p_ShowSelection()
         b__SelectionChanged = False
@@ -74,6 +74,10 @@ Partial Class HostForm
             o__Tree.SelectedNode = o_Node
             b__SyncingTree = False
         End If
+        Dim l_Selected As List(Of Object) = m_Document.Selection.Cast(Of Object).ToList()
+        For Each o_Node In d__Nodes.Values
+            o_Node.BackColor = If(l_Selected.Contains(o_Node.Tag), Color.LightSteelBlue, Color.Empty)
+        Next
     End Sub
 
     Private Sub p_ShowTitle()
@@ -92,6 +96,17 @@ Partial Class HostForm
         If b__SyncingTree Then Return
         Dim m_Topic As MM.Topic = f_NodeTopic(e.Node)
         If m_Topic IsNot Nothing Then m_Topic.SelectOnly()
+    End Sub
+
+    ''' <summary>
+    ''' Ctrl+click adds the topic to the selection instead of selecting only it.
+    ''' </summary>
+    Private Sub p_Tree_BeforeSelect(ByVal sender As Object, ByVal e As TreeViewCancelEventArgs)
+        If b__SyncingTree OrElse (Control.ModifierKeys And Keys.Control) = 0 Then Return
+        Dim m_Topic As MM.Topic = f_NodeTopic(e.Node)
+        If m_Topic Is Nothing Then Return
+        e.Cancel = True
+        m_Topic.Document.Selection.Add(m_Topic)
     End Sub
 
     Private Sub p_Tree_AfterLabelEdit(ByVal sender As Object, ByVal e As NodeLabelEditEventArgs)

@@ -65,7 +65,7 @@ Partial Class HostForm
         Dim o_Item As ToolStripItem
         Select Case m_Control.Kind
             Case MM.Control.ControlKind.TwoPartButton
-                Dim o_Split As New ToolStripSplitButton(s_Caption, f_Image(m_Command.ImagePath))
+                Dim o_Split As New RibbonSplitButton(s_Caption, f_Image(m_Command.ImagePath))
                 AddHandler o_Split.ButtonClick, Sub() m_Command.RaiseClick()
                 For Each m_Child As MM.Control In m_Control.Controls
                     p_AddRibbonItem(o_Split.DropDownItems, m_Child, True)
@@ -155,6 +155,29 @@ Partial Class HostForm
             b__SyncingCombo = False
         End Try
     End Sub
+
+    ''' <summary>
+    ''' A two-part button whose arrow opens its list. Mono's own split button tests a click on the
+    ''' arrow against bounds that hold only on the strip's first row.
+    ''' </summary>
+    Private Class RibbonSplitButton
+        Inherits ToolStripSplitButton
+
+        Public Sub New(ByVal s_Caption As String, ByVal o_Image As Image)
+            MyBase.New(s_Caption, o_Image)
+        End Sub
+
+        Protected Overrides Sub OnMouseDown(ByVal e As MouseEventArgs)
+            If ButtonBounds.Contains(e.Location) Then
+                MyBase.OnMouseDown(e)
+            ElseIf DropDown.Visible Then
+                HideDropDown()
+            Else
+                ShowDropDown()
+            End If
+        End Sub
+
+    End Class
 
     Private Function f_Caption(ByVal m_Command As MM.Command) As String
         Return m_Command.Caption.Replace(vbCrLf, " ").Replace(vbLf, " ")

@@ -57,6 +57,7 @@ Partial Class HostForm
         Controls.Add(o__Menu)
         MainMenuStrip = o__Menu
 
+        AddHandler o__Tree.BeforeSelect, AddressOf p_Tree_BeforeSelect
         AddHandler o__Tree.AfterSelect, AddressOf p_Tree_AfterSelect
         AddHandler o__Tree.AfterLabelEdit, AddressOf p_Tree_AfterLabelEdit
         AddHandler o__Tree.NodeMouseClick, AddressOf p_Tree_NodeMouseClick
@@ -279,6 +280,14 @@ Partial Class HostForm
                         m_Pane.RaiseSubmit()
                     Next
                     o_Dialog.DialogResult = DialogResult.OK
+                End Sub
+            ' Mono disables every other form while a dialog is modal, the add-in's embedded ones too.
+            AddHandler o_Dialog.Shown,
+                Sub()
+                    For Each o_Window As Control In l_Windows
+                        o_Window.Enabled = False
+                        o_Window.Enabled = True
+                    Next
                 End Sub
             o_Dialog.ShowDialog(Me)
             ' The windows belong to the add-in: they leave the dialog before it is disposed.

@@ -370,6 +370,15 @@ Namespace Mindjet.MindManager.Interop
             m__Document.p_RaiseHostEvent(MmEventFlag.mmEventFlagDocumentSelectionChanged, MmEventTime.mmEventTimeAfter, m__Document)
         End Sub
 
+        ''' <summary>
+        ''' Adds an object to the selection, as a Ctrl+click on it does.
+        ''' </summary>
+        Public Sub Add(ByVal Item As DocumentObject)
+            If l__Items.Contains(Item) Then Return
+            l__Items.Add(Item)
+            m__Document.p_RaiseHostEvent(MmEventFlag.mmEventFlagDocumentSelectionChanged, MmEventTime.mmEventTimeAfter, m__Document)
+        End Sub
+
         Friend Sub p_Unselect(ByVal o_Item As DocumentObject)
             If l__Items.Remove(o_Item) Then
                 m__Document.p_RaiseHostEvent(MmEventFlag.mmEventFlagDocumentSelectionChanged, MmEventTime.mmEventTimeAfter, m__Document)

@@ -474,7 +474,8 @@ Namespace Mindjet.MindManager.Interop
     End Class
 
     ''' <summary>
-    ''' The fill or text colour of a topic as an RRGGBB Integer; automatic until a value is set.
+    ''' The fill or text colour of a topic as an AARRGGBB Integer, always opaque (alpha FF) as the
+    ''' host gives it; automatic until a value is set.
     ''' </summary>
     Public Class TopicColor
 
@@ -491,7 +492,7 @@ Namespace Mindjet.MindManager.Interop
 
         Public Property Value As Integer
             Get
-                Return ValueValue
+                Return ValueValue Or &HFF000000
             End Get
             Set(ByVal value As Integer)
                 m__Topic.p_Modify(Sub()
