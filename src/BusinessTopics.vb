@@ -308,6 +308,8 @@ Module BusinessTopics
     Public Sub p_QueryUnpack(ByVal m_QueryTopic As Mindjet.MindManager.Interop.Topic)
         Dim i_Added As Integer = 0
         Dim i_Counter As Integer = 0
+        Dim b_SuspendState As Boolean = False
+        p_SuspendTopicEvents(b_SuspendState)
         Try
             If m_QueryTopic.HasAttributesNamespace("http://www.peldelix.com/resultsmanager/3") Then
                 Do
@@ -325,6 +327,7 @@ Module BusinessTopics
         Catch ex As Exception
             p_HandleError("in BusinessTopics.p_QueryUnpack()", "Exception", ex)
         End Try
+        p_RestoreTopicEvents(b_SuspendState)
         p_ViewBusinessTopic(m_QueryTopic, False)
     End Sub
     Private Sub p_DestroyPackUnpackCommand()

@@ -1336,7 +1336,7 @@ Module Ribbon
         ' When b_Preauthorised is False the user is asked, with the document path shown. Cancel
         ' returns False and keeps the edits pending. Publishing reloads the map's source document
         ' through o_G.SourceDocs: it is loaded if not yet open, otherwise reloaded with
-        ' IsReloadRequired cleared first. Topic events stay suspended meanwhile and are restored
+        ' IsReloadRequired set first. Topic events stay suspended meanwhile and are restored
         ' from b_SuspendState.
         Dim b_Success As Boolean = False
         If o_Map IsNot Nothing AndAlso
@@ -1356,7 +1356,7 @@ Module Ribbon
                 If Not o_G.SourceDocs.IsLoaded(sourced) Then
                     o_G.SourceDocs.Subscribe(i_SessionID, sourced, clsDocLink.enumDocLinkAction.dla_Load, True)
                 Else
-                    o_G.SourceDocs(sourced).IsReloadRequired = False
+                    o_G.SourceDocs(sourced).IsReloadRequired = True
                     o_G.SourceDocs.Subscribe(i_SessionID, sourced, clsDocLink.enumDocLinkAction.dla_Reload, True)
                 End If
                 ' The session's subscription is dropped as soon as the load or reload has run.
@@ -1512,7 +1512,7 @@ Module Ribbon
         b_Checked = False
     End Sub
 
-    Private Sub p_CmdHelpFile_Click() Handles m_CmdHelpFile.Click
+    Private Sub p_CmdHelpFile_Click() Handles m_CmdHelpFile.Click, m_CmdHelp.Click
         p_OpenDocument(o_G.Options.VendorHelpFile, o_G.Options.VendorHelpPage)
     End Sub
 
@@ -1534,7 +1534,7 @@ Module Ribbon
         p_OpenDocument(o_G.Options.VendorTutorialsFile, o_G.Options.VendorTutorialsPage)
     End Sub
 
-    Private Sub p_CmdAboutInfo_Click() Handles m_CmdAboutInfo.Click
+    Private Sub p_CmdAboutInfo_Click() Handles m_CmdAboutInfo.Click, m_CmdAbout.Click
         p_AboutCommand()
     End Sub
     Private Sub p_AboutCommand()

@@ -1901,7 +1901,9 @@ Partial Friend Class frmRMPane
                     Next
                 End If
             End If
-            Return o__LocalContexts
+            LocalContexts = o__LocalContexts
+            ' The list is kept only once its group exists.
+            If ContextsGroup Is Nothing Then o__LocalContexts = Nothing
         End Get
     End Property
 
@@ -2229,7 +2231,9 @@ Partial Friend Class frmRMPane
                     Next
                 End If
             End If
-            Return o__LocalAreas
+            LocalAreas = o__LocalAreas
+            ' The list is kept only once its group exists.
+            If AreasGroup Is Nothing Then o__LocalAreas = Nothing
         End Get
     End Property
 

@@ -36,6 +36,7 @@ Public Class HelpTests
     <Fact>
     Public Sub HelpOpensTheHelpPage()
         UI.Run(Sub() AssertOpens(R.T_BtnHelpFileCaption, R.T_VendorHelpPage_OLY))
+        UI.Run(Sub() AssertOpens(R.T_BtnHelpCaption, R.T_VendorHelpPage_OLY))
     End Sub
 
     <Fact>

@@ -187,15 +187,18 @@ Public Class PaneTests
         UI.Run(Sub()
                    Using h As New Host()
                        Dim t As Topic = h.AddTask("Plan trip")
+                       ' A label shown before the map has the add-in's markers.
+                       t.TextLabels.AddTextLabel("Misc")
                        Dim f = OpenPane(h, t)
                        TypeAndLeave(f.txtContexts, "Phone", f.cboContexts)
-                       f.cboAreas.Text = "Travel"
+                       f.cboAreas.Text = "In Tray"
                        f.btnAddArea.PerformClick()
                        Assert.True(t.TextLabels.ContainsTextLabel("Phone"))
-                       Assert.True(t.TextLabels.ContainsTextLabel("Travel"))
+                       Assert.True(t.TextLabels.ContainsTextLabel("In Tray"))
                        TypeAndLeave(f.txtContexts, "", f.cboContexts)
                        Assert.False(t.TextLabels.ContainsTextLabel("Phone"))
-                       Assert.True(t.TextLabels.ContainsTextLabel("Travel"))
+                       Assert.True(t.TextLabels.ContainsTextLabel("In Tray"))
+                       Assert.Single(h.Doc.MapMarkerGroups.Cast(Of MapMarkerGroup).Single(Function(g) g.Name = R.T_AssetNameAreas).Cast(Of MapMarker).Where(Function(m) m.Label = "In Tray"))
                    End Using
                End Sub)
     End Sub

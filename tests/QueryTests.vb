@@ -151,13 +151,19 @@ Public Class QueryTests
                        Dim q As Topic = Dashboard(h)
                        h.Click(R.T_BtnQueryRefreshAllCaption)
                        Assert.False(h.Enabled(R.T_BtnQueryPublishCaption))
+                       Dim d_Src As Document = h.App.Documents.Open(s_Src)
+                       h.Doc.Activate()
                        Find(q, "Remote task").Text = "Remote task renamed"
                        Assert.True(h.Checked(R.T_BtnQueryPublishCaption))
                        h.Dialogs.Answer(DialogResult.OK)
                        Assert.True(h.Click(R.T_BtnQueryPublishCaption))
                        Assert.False(h.Enabled(R.T_BtnQueryPublishCaption))
-                       Dim d_Src As Document = h.App.Documents.Open(s_Src)
                        Assert.Equal("Remote task renamed", d_Src.CentralTopic.SubTopics()(1).Text)
+                       ' Once the dashboard is scanned, an edit to a result alone is published too.
+                       Find(q, "Remote task renamed").Text = "Remote task done"
+                       h.Dialogs.Answer(DialogResult.OK)
+                       Assert.True(h.Click(R.T_BtnQueryPublishCaption))
+                       Assert.Equal("Remote task done", d_Src.CentralTopic.SubTopics()(1).Text)
                    End Using
                End Sub)
     End Sub
@@ -302,9 +308,12 @@ Public Class QueryTests
     Public Sub PackHidesTheQuerySubtopicsAndUnpackRestoresThem()
         UI.Run(Sub()
                    Using h As New Host()
-                       Dim q As Topic = NewQuery(h, "Tasks", Tasks)
+                       ' Refreshed results as well: restoring them is no edit to publish.
+                       Dim q As Topic = Dashboard(h)
+                       h.Click(R.T_BtnQueryRefreshAllCaption)
                        q.AddSubTopic("One").AddSubTopic("Two")
                        q.AddSubTopic("Three")
+                       Dim l As List(Of String) = Texts(q)
                        h.Select(q)
                        Dim c As Command = TypeCmd(h, R.T_QBT_PackUnpackCaption)
                        Dim b_Packed As Boolean
@@ -312,7 +321,8 @@ Public Class QueryTests
                        Assert.Equal(0, q.SubTopics.Count)
                        Raise(c, b_Packed)
                        Assert.True(b_Packed)
-                       Assert.Equal({"One", "Two", "Three"}, Texts(q))
+                       Assert.Equal(l, Texts(q))
+                       Assert.False(h.Enabled(R.T_BtnQueryPublishCaption))
                        Raise(c, b_Packed)
                        Assert.False(b_Packed)
                    End Using
