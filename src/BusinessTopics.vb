@@ -446,6 +446,7 @@ Module BusinessTopics
             p_WriteBTActiveFlag(m_QueryTopic, f_TristateToBool(v_QueryData.b_Active))
             m_QueryTopic.Text = v_QueryData.s_Title
             m_QueryTopic.Notes.Text = v_QueryData.s_Description
+            m_QueryTopic.Notes.Commit()
             p_WriteBTSelectClause(m_QueryTopic, v_QueryData.s_SelectClause)
             p_WriteBTWhereClause(m_QueryTopic, v_QueryData.s_WhereClause)
             p_WriteBTOrderbyClause(m_QueryTopic, v_QueryData.s_OrderByClause)
@@ -814,10 +815,10 @@ Module BusinessTopics
         End If
         m_clsMap = Nothing
     End Sub
-    Private Sub m_cpdsQuery_CanDefineProperties(ByRef pCanDefineProperties As Boolean)
+    Private Sub m_cpdsQuery_CanDefineProperties(ByRef pCanDefineProperties As Boolean) Handles m_cpsdQuery.CanDefineProperties
         pCanDefineProperties = False
     End Sub
-    Private Sub m_cpdsQuery_CanShowBasicOrAllProperties(ByRef pCanShowBasicOrAllProperties As Boolean)
+    Private Sub m_cpdsQuery_CanShowBasicOrAllProperties(ByRef pCanShowBasicOrAllProperties As Boolean) Handles m_cpsdQuery.CanShowBasicOrAllProperties
         pCanShowBasicOrAllProperties = True
     End Sub
 

@@ -126,6 +126,10 @@ Namespace Mindjet.MindManager.Interop
 
         Public Property ShortForm As Boolean
 
+        ' The host asks these before it offers to define or show properties; the stand-in offers neither.
+        Public Event CanDefineProperties(ByRef pCanDefineProperties As Boolean)
+        Public Event CanShowBasicOrAllProperties(ByRef pCanShowBasicOrAllProperties As Boolean)
+
         Public ReadOnly Property CustomPropertyDefinitionCollection As CustomPropertyDefinitionCollection
             Get
                 Return m__Collection
