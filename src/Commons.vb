@@ -597,6 +597,7 @@ Module Commons
       o_Process.Start()
       ' This blocks the calling thread for 250 ms.
       Threading.Thread.Sleep(250) ' let it start
+      o_Process.Dispose()
       o_Process = Nothing
 
    End Sub
@@ -637,6 +638,7 @@ Module Commons
 
       o_Process.Start()
       Threading.Thread.Sleep(250) ' let it start
+      o_Process.Dispose()
 
    End Sub
 
