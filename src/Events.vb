@@ -366,6 +366,9 @@ Friend Sub m_EventIdle_Fire(ByVal eventFlag As Integer, ByVal time As MmEventTim
 
     Catch ex As Exception
 
+        If o_G.Diagnostic.Events Then
+            o_G.Diagnostic.Append(Commons.f_GetExceptionText(ex, "m_EventIdle_Fire(Catch) = "))
+        End If
         ' Releases only if idle still holds the slot, so a hold taken by another handler survives.
         p_ReleaseEventHandler(enumActiveEventHandlers.aeh_Idle)
 
@@ -431,7 +434,9 @@ Friend Sub m_EventObjectDeleted_Fire(ByVal eventFlag As Integer, ByVal time As M
 
             ' Before-modified notifications stay off from a topic or relationship delete until the
             ' next after-modified event turns them back on.
-            m_EventBeforeObjectModified.Enabled = False
+            If m_EventBeforeObjectModified IsNot Nothing Then
+                m_EventBeforeObjectModified.Enabled = False
+            End If
 
             If f_IsEventHandlerFree() Then
 
