@@ -1416,6 +1416,7 @@ Module Ribbon
             b_Enabled = True
             b_Checked = o_G.Maps.ActiveMap.IsShared
         Else
+            b_Enabled = False
             b_Checked = False
         End If
     End Sub
