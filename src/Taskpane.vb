@@ -105,10 +105,11 @@ Module TaskPane
     If Not m_TaskPane Is Nothing Then
       ' A pane found by f_CreateTaskPane gets its saved handle back instead of being deleted.
       If b_Existed Then
-        f_SetTaskPaneHWnd(m_TaskPane, i_SavedHWnd)
+        b_ReturnValue = f_SetTaskPaneHWnd(m_TaskPane, i_SavedHWnd)
       Else
         m_TaskPane.Visible = False
         m_TaskPane.Delete()
+        b_ReturnValue = True
       End If
       ' Clearing the reference makes the next f_CreateTaskPane search again.
       m_TaskPane = Nothing
