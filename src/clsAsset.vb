@@ -50,6 +50,7 @@ Friend Class clsAsset
     Friend Sub New(ByVal i_ID As Integer, ByVal e_Type As enumType, ByVal b_Inheritable As Boolean, ByVal e_Format As enumFormat, ByVal s_Value As String)
         Me.i__ID = i_ID
         Me.e__Type = e_Type
+        Me.b__Inheritable = b_Inheritable
         Me.e__Format = e_Format
         Me.s__Value = s_Value
     End Sub 'new
