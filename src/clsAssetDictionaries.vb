@@ -327,12 +327,11 @@ Friend Class clsAssetDictionary
         ' i__SaveRevision behind, so the next save retries.
         If i__SaveRevision <> i__Revision Then
             Try
-                Dim o_File As New System.IO.StreamWriter(FilePath, False)
-                ' Names are joined by CRLF with no trailing newline, and ReadAllLines reads the
-                ' same list back.
-                o_File.Write(Join(o__Names.ToArray, vbCrLf))
-                o_File.Close()
-                o_File.Dispose()
+                Using o_File As New System.IO.StreamWriter(FilePath, False)
+                    ' Names are joined by CRLF with no trailing newline, and ReadAllLines reads the
+                    ' same list back.
+                    o_File.Write(Join(o__Names.ToArray, vbCrLf))
+                End Using
                 i__SaveRevision = i__Revision
             Catch ex As Exception
                 p_HandleError(String.Format("While writing dictionary file at {0}", FilePath), "Exception", ex)
