@@ -932,7 +932,7 @@ Friend Class clsDatabase
                     o_Reader.Close()
 
                     'And VCO distinct count
-                    o_Command.CommandText = "SELECT COUNT(DISTINCT vco_guid) FROM v1;"
+                    o_Command.CommandText = "SELECT COUNT(DISTINCT vco_pk) FROM v1;"
                     o_Reader = o_Command.ExecuteReader
 
                     If o_Reader.Read AndAlso Not o_Reader.IsDBNull(0) Then
