@@ -405,6 +405,7 @@ Friend Class clsMap
                 m_Mmg.AddStockIconMarker(My.Resources.T_colCommitted0, Utilities.f_StockIconURNtoCode(My.Resources.T_IconSomedaySig))
             End If
             'initialize
+            i_Deleted = 0
             For Each m_Mmg In m__Document.MapMarkerGroups
                 If m_Mmg.Type = MmMapMarkerGroupType.mmMapMarkerGroupTypeIcon Then
                     i_Count = m_Mmg.Count
@@ -450,6 +451,7 @@ Friend Class clsMap
                 End If
             Next m_Mmg
             'End of routine
+            i_Deleted = 0
 
 
             For Each m_Mmg In m__Document.MapMarkerGroups
