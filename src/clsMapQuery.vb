@@ -254,8 +254,11 @@ Friend Class clsMapQuery
                                 Case Utilities.enumDashDestination.dde_ThisMap, Utilities.enumDashDestination.dde_ThisMapNoRoot
                                     Dim b_SuspendTopicInsertedEvent As Boolean = False
                                     Events.p_SuspendTopicEvents(b_SuspendTopicInsertedEvent)
-                                    Me.o__QueryVCOTree.RenderToTopics(m_Topic, e_DashDestination)
-                                    Events.p_RestoreTopicEvents(b_SuspendTopicInsertedEvent)
+                                    Try
+                                        Me.o__QueryVCOTree.RenderToTopics(m_Topic, e_DashDestination)
+                                    Finally
+                                        Events.p_RestoreTopicEvents(b_SuspendTopicInsertedEvent)
+                                    End Try
                                 Case Utilities.enumDashDestination.dde_Taskpane
                                     Me.o__QueryVCOTree.RenderToTreeview(s_Title, ConnectFunctions.o_G.RMPane.TreeViewControl)
                                     Ribbon.p_ActivateTaskPane(clsRMPane.enumTaskPanePage.tpp_Dashboard, TriState.True)
@@ -264,6 +267,7 @@ Friend Class clsMapQuery
                     End If 'valid business topic
                 End If 'valid topic
             Catch ex As Exception
+                Me.ErrorLog.Add(ex.Message)
             End Try
         Next 'next schedule topic
     End Sub
