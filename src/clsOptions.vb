@@ -655,6 +655,9 @@ Friend Class clsOptions
 			' including 404, ends up as False.
 			o_Response = o_Request.GetResponse
 			b_Read = True
+		Catch e As Net.WebException
+			b_Read = False
+			If e.Response IsNot Nothing Then e.Response.Close()
 		Catch e As Exception
 			b_Read = False
 		End Try
