@@ -235,15 +235,15 @@ Friend Class clsPerUserInit
             i__DirectoriesCreated = 0
             i__FilesChecked = 0
             i__FilesCopied = 0
-            b_OK = b_OK Or f_CopyToLibrary(MmDirectory.mmDirectoryApplication, b_Installing, b_ForcedUpdate)
-            b_OK = b_OK Or f_CopyToLibrary(MmDirectory.mmDirectoryBackgroundImages, b_Installing, b_ForcedUpdate)
-            b_OK = b_OK Or f_CopyToLibrary(MmDirectory.mmDirectoryIcons, b_Installing, b_ForcedUpdate)
-            b_OK = b_OK Or f_CopyToLibrary(MmDirectory.mmDirectoryImages, b_Installing, b_ForcedUpdate)
-            b_OK = b_OK Or f_CopyToLibrary(MmDirectory.mmDirectoryMapMarkerLists, b_Installing, b_ForcedUpdate)
-            b_OK = b_OK Or f_CopyToLibrary(MmDirectory.mmDirectoryMapParts, b_Installing, b_ForcedUpdate)
-            b_OK = b_OK Or f_CopyToLibrary(MmDirectory.mmDirectoryShapes, b_Installing, b_ForcedUpdate)
-            b_OK = b_OK Or f_CopyToLibrary(MmDirectory.mmDirectoryStyles, b_Installing, b_ForcedUpdate)
-            b_OK = b_OK Or f_CopyToLibrary(MmDirectory.mmDirectoryTemplates, b_Installing, b_ForcedUpdate)
+            b_OK = b_OK And f_CopyToLibrary(MmDirectory.mmDirectoryApplication, b_Installing, b_ForcedUpdate)
+            b_OK = b_OK And f_CopyToLibrary(MmDirectory.mmDirectoryBackgroundImages, b_Installing, b_ForcedUpdate)
+            b_OK = b_OK And f_CopyToLibrary(MmDirectory.mmDirectoryIcons, b_Installing, b_ForcedUpdate)
+            b_OK = b_OK And f_CopyToLibrary(MmDirectory.mmDirectoryImages, b_Installing, b_ForcedUpdate)
+            b_OK = b_OK And f_CopyToLibrary(MmDirectory.mmDirectoryMapMarkerLists, b_Installing, b_ForcedUpdate)
+            b_OK = b_OK And f_CopyToLibrary(MmDirectory.mmDirectoryMapParts, b_Installing, b_ForcedUpdate)
+            b_OK = b_OK And f_CopyToLibrary(MmDirectory.mmDirectoryShapes, b_Installing, b_ForcedUpdate)
+            b_OK = b_OK And f_CopyToLibrary(MmDirectory.mmDirectoryStyles, b_Installing, b_ForcedUpdate)
+            b_OK = b_OK And f_CopyToLibrary(MmDirectory.mmDirectoryTemplates, b_Installing, b_ForcedUpdate)
             If b_Installing Then
                 If b_OK Then
                     p_Log(f_Format("%1% directories checked, %2% directories created, %3% files checked, %4% files copied", i__DirectoriesChecked.ToString, i__DirectoriesCreated.ToString, i__FilesChecked.ToString, i__FilesCopied.ToString))
@@ -411,7 +411,7 @@ Friend Class clsPerUserInit
                         o_RecipientFile.Delete()
                     Next
                 Catch ex As Exception
-                    p_Log(f_Format("Failed to delete cache file [%1%]%n%%2%", o_RecipientFile.FullName, ex.Message))
+                    p_Log(f_Format("Failed to delete cache file [%1%]%n%%2%", If(o_RecipientFile Is Nothing, od_Recipient.FullName, o_RecipientFile.FullName), ex.Message))
                 End Try
             End If
 
