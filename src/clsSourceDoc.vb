@@ -364,10 +364,9 @@ Friend Class clsSourceDoc
       Try
         ' False overwrites any previous cache file. The content is the whole current SQL list,
         ' including the VCO, link and asset rows appended so far.
-        Dim sw As New IO.StreamWriter(CachePath, False)
-        sw.Write(Join(GetSQL.ToArray, vbCrLf))
-        sw.Close()
-        sw.Dispose()
+        Using sw As New IO.StreamWriter(CachePath, False)
+          sw.Write(Join(GetSQL.ToArray, vbCrLf))
+        End Using
       Catch ex As Exception
         p_HandleError(String.Format("While writing cache file at {0}", CachePath), "Exception", ex)
       End Try
@@ -410,6 +409,7 @@ Friend Class clsSourceDoc
     ' A nested call for this document while it is loading returns True and does nothing.
     If Not b__IsLoadBusy Then ' Only run once per explicit Load() call
       b__IsLoadBusy = True
+      Try
 
       ' Publish-only loads do not enter the query session.
       If Not b_PublishOnly Then o_G.Database.AddToQuerySession(DocumentID)
@@ -499,7 +499,9 @@ Friend Class clsSourceDoc
         b_Success = False
       End If
 
-      b__IsLoadBusy = False
+      Finally
+        b__IsLoadBusy = False
+      End Try
     End If
     Return b_Success
   End Function
@@ -648,13 +650,16 @@ Friend Class clsSourceDoc
           If o_G.Diagnostic.MapReader Then o_G.Diagnostic.Append(String.Format("clsSourceDoc.f_LoadMap() : Opening map from disk: {0}", FileName))
           ' As a last resort the map is opened in the application, read, then closed.
           o_Map = m_MindManager.Documents(True).Open(FilePath, "", False)
+          Try
           If MapReader.LoadMap(o_Map, e_Action, b_PublishOnly) Then
             b_Success = True
             p_WriteCacheFile()
           Else
             Log = String.Format("Failed to load just opened map at {0}", o_Map.FullName)
           End If
-          o_Map.Close()
+          Finally
+            o_Map.Close()
+          End Try
         End If
       Catch ex As Exception
         Log = String.Format("Exception while loading map opened from disk at {0}{1}{2}", FilePath, vbCrLf, ex.ToString)
