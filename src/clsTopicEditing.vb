@@ -43,6 +43,10 @@ Friend Class clsTopicEditing
             e__BlockingIcon = f_StockIconURNtoCode(My.Resources.T_IconBlockingSig)
         End If
 
+        If My.Resources.T_IconProjectSig.StartsWith("urn:mindjet:") Then
+            e__ProjectIcon = f_StockIconURNtoCode(My.Resources.T_IconProjectSig)
+        End If
+
         If My.Resources.T_IconSubprojectSig.StartsWith("urn:mindjet:") Then
             e__SubprojectIcon = f_StockIconURNtoCode(My.Resources.T_IconSubprojectSig)
         End If
