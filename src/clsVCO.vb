@@ -927,7 +927,7 @@ Friend Class clsVCO
                 Me.Summary = My.Resources.T_colPriorityNone
             End If
         Case "vco_priority_raw".ToUpper
-            If Me.HasPriority Then
+            If Me.HasPriorityRaw Then
                 Me.Summary = String.Format(My.Resources.T_colPriorityRaw, Me.PriorityRaw.ToString)
             Else
                 Me.Summary = My.Resources.T_colPriorityRawNone
