@@ -333,7 +333,7 @@ Friend Class clsVCOTreeNode
                                                             o_VCONodeTree.LeafCount.ToString, _
                                                             sb_SessionList.ToString, _
                                                             Now.ToString)
-                .Description = String.Format(sXDescription)
+                .Description = sXDescription
                 .XDescription = String.Empty
                 sb_SessionList = Nothing
             Else
@@ -557,7 +557,7 @@ Friend Class clsVCOTreeNode
                                             ' Cleanup: Remove any markers that are in the wrong group
                                             For Each o_MapMarkerGroup As MapMarkerGroup In m_ChildTopic.Document.MapMarkerGroups
                                                 If (o_MapMarkerGroup.Type = MmMapMarkerGroupType.mmMapMarkerGroupTypeTextLabel) Then
-                                                    If (String.Compare(o_MapMarkerGroup.Name.Trim, o_Asset.Group, True) <> 0) Then
+                                                    If (String.Compare(o_MapMarkerGroup.Name.Trim, o_Asset.Group.Trim, True) <> 0) Then
                                                         For Each o_MapMarker As MapMarker In o_MapMarkerGroup
                                                             If (o_MapMarker.Label.Trim.ToUpper = s_AssetName.ToUpper) Then
                                                                 o_MapMarker.Delete()

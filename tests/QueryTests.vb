@@ -101,6 +101,11 @@ Public Class QueryTests
                        Assert.Equal(1, q.SubTopics.Count)
                        Assert.True(q.SubTopics()(1).Attributes(NS).HasAttribute("Exclude"))
                        Assert.Equal({"Local task 2", "Remote task"}, Texts(q).Skip(1).OrderBy(Function(x) x))
+                       ' Braces in a map's name reach the results' description as plain text.
+                       h.Doc.SaveAs(Path.Combine(Path.GetDirectoryName(s_Src), "dash {1}.mmap"))
+                       Assert.True(h.Click(R.T_BtnQueryRefreshCaption))
+                       Assert.Equal({"Local task 2", "Remote task"}, Texts(q).Skip(1).OrderBy(Function(x) x))
+                       Assert.Contains("dash {1}", q.SubTopics()(1).Notes.Text)
                    End Using
                End Sub)
     End Sub
