@@ -263,7 +263,7 @@ Friend Class clsVCOWrapper
                     ' example, arrows (True, False) are viable, while (True, True) or (UseDefault,
                     ' False) are not.
                     If Not (Me.ConnectionHasArrow(0) = TriState.UseDefault) _
-                            And Not (Me.ConnectionHasArrow(0) = TriState.UseDefault) _
+                            And Not (Me.ConnectionHasArrow(1) = TriState.UseDefault) _
                             AndAlso Me.ConnectionHasArrow(0) <> Me.ConnectionHasArrow(1) _
                             And Not (Me.ConnectionGuid(0) = Guid.Empty) _
                             And Not (Me.ConnectionGuid(1) = Guid.Empty) Then
@@ -470,10 +470,10 @@ DoFunctionals:
                         Case clsVCO.enumVCOType.vct_Project
                             'Don't touch it.
                         Case clsVCO.enumVCOType.vct_Subproject
-                            .ProjectGuid = Me.o__ParentWrapper.VCO.ProjectGuid
+                            .ProjectGuid = o_ParentWrapper.VCO.ProjectGuid
                         Case Else 'All children
-                            .ProjectGuid = Me.o__ParentWrapper.VCO.ProjectGuid
-                            .SubprojectGuid = Me.o__ParentWrapper.VCO.SubprojectGuid
+                            .ProjectGuid = o_ParentWrapper.VCO.ProjectGuid
+                            .SubprojectGuid = o_ParentWrapper.VCO.SubprojectGuid
                     End Select
                 End If
 
