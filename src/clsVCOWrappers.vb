@@ -220,7 +220,7 @@ Friend Class clsVCOWrappers
                                         .VCO.VCOGuid = .VCO.GhostVCO.VCOGuid
                                         .VCO.SourceDoc = .VCO.GhostVCO.SourceDoc
                                         .VCO.SourceDocID = .VCO.GhostVCO.SourceDocID
-                                        .VCO.SourceDocPath = .VCO.GhostVCO.GhostVCO.SourceDocPath
+                                        .VCO.SourceDocPath = .VCO.GhostVCO.SourceDocPath
                                         .VCO.SourceDocType = .VCO.GhostVCO.SourceDocType
                                         o_Target("http://www.peldelix.com/resultsmanager/3").SetAttributeValue( _
                                                        "GhostVCO", .VCO.XML _
