@@ -1001,6 +1001,7 @@ Partial Friend Class frmRMPane
                                     ' and, unless start dates are private, written back
                                     ' afterwards, so changing the start date leaves the due date
                                     ' as it was.
+                                    d_DueDate = #12/30/1899#
                                     If Not .DueDateReadOnly And .HasDueDate Then
                                         d_DueDate = .DueDate
                                     End If
@@ -1019,10 +1020,10 @@ Partial Friend Class frmRMPane
                     Catch ex As Exception
 
                     End Try
+                    p_ReleaseLock(enumControlLocks.clc_dtpDueDate)
                     If Not ConnectFunctions.o_G.Options.PrivateStartDates Then
                         p_ReadDueDate()
                     End If
-                    p_ReleaseLock(enumControlLocks.clc_dtpDueDate)
                     p_ReleaseLock(enumControlLocks.clc_dtpStartDate)
 
                 End If

@@ -146,6 +146,14 @@ Public Class PaneTests
                        Pick(f.cboDueDateNotice, CInt(Utilities.enumDueDateNotice.ddn_1Week).ToString)
                        Assert.Equal(#3/13/2027#, t.Task.StartDate.Date)
                        Assert.Equal(-1, f.cboDueDateNotice.SelectedIndex)
+                       ' A start date for two tasks keeps each one's own due date, or none.
+                       Dim u As Topic = h.AddTask("Book hotel")
+                       h.Select(t)
+                       h.Doc.Selection.Add(u)
+                       f.dtpStartDate.Value = #3/2/2027#
+                       Assert.Equal(#3/2/2027#, u.Task.StartDate.Date)
+                       Assert.Equal(#3/20/2027#, t.Task.DueDate.Date)
+                       Assert.False(u.Task.HasDueDate)
                    End Using
                End Sub)
     End Sub
