@@ -815,10 +815,10 @@ Module BusinessTopics
         End If
         m_clsMap = Nothing
     End Sub
-    Private Sub m_cpdsQuery_CanDefineProperties(ByRef pCanDefineProperties As Boolean) Handles m_cpsdQuery.CanDefineProperties
+    Private Sub m_cpsdQuery_CanDefineProperties(ByRef pCanDefineProperties As Boolean) Handles m_cpsdQuery.CanDefineProperties
         pCanDefineProperties = False
     End Sub
-    Private Sub m_cpdsQuery_CanShowBasicOrAllProperties(ByRef pCanShowBasicOrAllProperties As Boolean) Handles m_cpsdQuery.CanShowBasicOrAllProperties
+    Private Sub m_cpsdQuery_CanShowBasicOrAllProperties(ByRef pCanShowBasicOrAllProperties As Boolean) Handles m_cpsdQuery.CanShowBasicOrAllProperties
         pCanShowBasicOrAllProperties = True
     End Sub
 
