@@ -60,7 +60,7 @@ Friend Class clsTransactionWrapper
     p__Handler = Nothing
   End Sub
 
-  Private Sub p_Transaction_Execute(m_Document As Document) Handles m__Transaction.Execute
+  Private Sub m_Transaction_Execute(m_Document As Document) Handles m__Transaction.Execute
     Try
       '*** Invoke calling procedure
       Call p__Handler.Invoke(m_Document)

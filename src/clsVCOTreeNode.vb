@@ -770,7 +770,7 @@ Friend Class clsVCOTreeNode
             If Me.VCO.IsOrderingColumn Then
                 ' Ordering column node
                 s_Summary = Me.VCO.Summary
-                p_tnvOrderingColumn(s_tvnImage, s_tvnTip, s_tvnTag)
+                p_tvnOrderingColumn(s_tvnImage, s_tvnTip, s_tvnTag)
             Else
                 ' Un-ordered column node
                 b_NodeIsActionable = True
@@ -885,14 +885,14 @@ Friend Class clsVCOTreeNode
     End Sub
 
     ' ###################################################
-    ' Sub       : p_tnvOrderingColumn
+    ' Sub       : p_tvnOrderingColumn
     ' Purpose   : Determines Image, Tooltip and Tag value for this ordering column (if present)
     ' Parameters: s_tvnImage (byRef String) - Icon for this node
     '             s_tvnTip (ByRef String) - Tooltip for this node
     '             s_tvnTag (ByRef String) - Tag value (usually filename#guid)
     ' Notes     : 
     ' ###################################################
-    Private Sub p_tnvOrderingColumn(ByRef s_tvnImage As String, _
+    Private Sub p_tvnOrderingColumn(ByRef s_tvnImage As String, _
                                     ByRef s_tvnTip As String, _
                                     ByRef s_tvnTag As String)
 

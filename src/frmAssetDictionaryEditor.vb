@@ -120,7 +120,7 @@ Friend Class frmAssetDictionaryEditor
         Me.Close()
     End Sub
 
-    Private Sub frmQueryEditor_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles MyBase.FormClosing
+    Private Sub frmAssetDictionaryEditor_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles MyBase.FormClosing
 
         If Not o__AssetDictionary Is Nothing AndAlso f_HasUnsavedChanges() Then
             Select Case MsgBox(String.Format("Save changes to {0}?", o__AssetDictionary.Caption), _

@@ -118,7 +118,7 @@ Friend Class frmOptions
         chkRefreshCacheFiles.Enabled = chkUseCacheFiles.Checked
     End Sub
 
-    Private Sub btnDictionariesFolder_Click(sender As Object, e As System.EventArgs) Handles btnDictionaryFolder.Click
+    Private Sub btnDictionaryFolder_Click(sender As Object, e As System.EventArgs) Handles btnDictionaryFolder.Click
 
         Using fbDictionariesLocation
             With fbDictionariesLocation

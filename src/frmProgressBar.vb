@@ -13,7 +13,7 @@ Friend Class frmProgressBar
 
     End Enum
 
-    Private Sub frmProgress_Load(ByVal sender As System.Object, _
+    Private Sub frmProgressBar_Load(ByVal sender As System.Object, _
                                        ByVal e As System.EventArgs) Handles Me.Load
 
         ' Title.
