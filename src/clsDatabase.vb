@@ -632,7 +632,7 @@ Friend Class clsDatabase
                             Next
                         End If
 
-                        o_VCO.SQLImport(o_Reader, s_ColumnNames, -99999)
+                        o_VCO.SQLImport(o_Reader, s_ColumnNames, N_NoIndex)
                         b_Result = True
                     End If
                     o_Reader.Close()

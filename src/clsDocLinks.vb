@@ -94,8 +94,8 @@ Friend Class clsDocLinks
     ''' </summary>
     Private Sub p_Add(ByVal s_Url As String, ByVal e_Type As clsDocLink.enumDocLinkType, ByVal e_Action As clsDocLink.enumDocLinkAction)
         Dim i_Index As Integer = f_GetIndex(s_Url)
-        ' -99999 is the "not found" value from f_GetIndex.
-        If i_Index = -99999 Then
+        ' N_NoIndex is the "not found" value from f_GetIndex.
+        If i_Index = N_NoIndex Then
             'add it
             DocLinks.Add(New clsDocLink(i__SubscriberID, s_Url, e_Type, e_Action))
         Else
@@ -151,7 +151,7 @@ Friend Class clsDocLinks
 
     Private Function f_GetIndex(ByVal s_Url As String) As Integer
         'linear search for the index based on input URL
-        Dim i_Returned As Integer = -99999
+        Dim i_Returned As Integer = N_NoIndex
         If HasDocLinks Then
             For index As Integer = 0 To DocLinks.Count - 1
                 ' Case-insensitive, so paths differing only in case share one link.

@@ -611,7 +611,7 @@ Friend Class clsMapReader
 												' leaves PriorityRaw untouched.
 												If Integer.TryParse(s_AttrValue.Substring(T_XmlAV_TaskPriority.Length), i_PriorityRaw) Then
 													If i_PriorityRaw = 0 Then
-														CType(col_VCOWrapperStack.Peek, clsVCOWrapper).VCO.PriorityRaw = 10
+														CType(col_VCOWrapperStack.Peek, clsVCOWrapper).VCO.PriorityRaw = clsVCO.N_LowestPriority
 													Else
 														CType(col_VCOWrapperStack.Peek, clsVCOWrapper).VCO.PriorityRaw = i_PriorityRaw
 													End If

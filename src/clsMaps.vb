@@ -130,8 +130,8 @@ Friend Class clsMaps
 
         Dim n_Idx As Integer
         n_Idx = f_IndexOfDocument(m_Document)
-        ' -99999 is the not-found result of f_IndexOfDocument and f_IndexOfMap.
-        If Not (n_Idx = -99999) Then
+        ' N_NoIndex is the not-found result of f_IndexOfDocument and f_IndexOfMap.
+        If Not (n_Idx = N_NoIndex) Then
             If Not (m_Maps(n_Idx) Is Nothing) Then
 
                 ' The pane must not keep a reference to the map that is about to be destroyed.
@@ -181,7 +181,7 @@ Friend Class clsMaps
             Dim n_Idx As Integer
             n_Idx = f_IndexOfDocument(m_Document)
             Map = Nothing
-            If n_Idx = -99999 Then
+            If n_Idx = N_NoIndex Then
                 If b_CreateIfNotFound Then
                     n_Idx = f_FirstFree(m_Document)
 
@@ -226,14 +226,14 @@ Friend Class clsMaps
         f_FirstFree = n_Idx
     End Function
     Friend Function ContainsMap(ByVal o_Map As clsMap) As Boolean
-        ContainsMap = Not (f_IndexOfMap(o_Map) = -99999)
+        ContainsMap = Not (f_IndexOfMap(o_Map) = N_NoIndex)
     End Function
     Friend Function ContainsDocument(ByVal m_Document As Mindjet.MindManager.Interop.Document) As Boolean
-        ContainsDocument = Not (f_IndexOfDocument(m_Document) = -99999)
+        ContainsDocument = Not (f_IndexOfDocument(m_Document) = N_NoIndex)
     End Function
     Private Function f_IndexOfDocument(ByVal m_Document As Mindjet.MindManager.Interop.Document) As Integer
         Dim i As Integer
-        f_IndexOfDocument = -99999
+        f_IndexOfDocument = N_NoIndex
         If Not m_Document Is Nothing Then
             For i = 0 To m_nSize - 1
                 If Not m_Maps(i) Is Nothing Then
@@ -247,7 +247,7 @@ Friend Class clsMaps
     End Function
     Private Function f_IndexOfMap(ByVal o_Map As clsMap) As Integer
         Dim i As Integer
-        f_IndexOfMap = -99999
+        f_IndexOfMap = N_NoIndex
         If Not o_Map Is Nothing Then
             For i = 0 To m_nSize - 1
                 If Not m_Maps(i) Is Nothing Then

@@ -98,7 +98,7 @@ Friend Class clsSourceDoc
 
   Friend ReadOnly Property DocumentType() As enumDocumentType
     Get
-      If e__DocumentType = 0 Then
+      If e__DocumentType = enumDocumentType.edt_None Then
         ' Call f_ParseURL to set the document type
         Dim s_FileName As String = String.Empty
 
@@ -147,27 +147,27 @@ Friend Class clsSourceDoc
 
   Friend ReadOnly Property HasSubscriber(ByVal i_SubscriberID As Integer) As Boolean
     Get
-      ' -99999 is the "not found" value from f_FindSubscriber.
-      Return f_FindSubscriber(i_SubscriberID) <> -99999
+      ' N_NoIndex is the "not found" value from f_FindSubscriber.
+      Return f_FindSubscriber(i_SubscriberID) <> N_NoIndex
     End Get
   End Property
 
   Friend Sub AddSubscriber(ByVal i_SubscriberID As Integer)
     ' Adding an existing ID does nothing, so each ID appears at most once.
-    If f_FindSubscriber(i_SubscriberID) = -99999 Then
+    If f_FindSubscriber(i_SubscriberID) = N_NoIndex Then
       Subscribers.Add(New clsSubscriber(i_SubscriberID))
     End If
   End Sub
 
   Friend Sub RemoveSubscriber(i_SubscriberID As Integer)
     Dim i_Index As Integer = f_FindSubscriber(i_SubscriberID)
-    If i_Index <> -99999 Then
+    If i_Index <> N_NoIndex Then
       Subscribers.RemoveAt(i_Index)
     End If
   End Sub
 
   Private Function f_FindSubscriber(ByVal i_SubscriberID As Integer) As Integer
-    Dim i_Index As Integer = -99999
+    Dim i_Index As Integer = N_NoIndex
 
     If o__Subscribers IsNot Nothing Then
       For i As Integer = 0 To o__Subscribers.Count - 1

@@ -337,7 +337,7 @@ Friend Class clsVCO
     Friend ReadOnly Property HasPriority As Boolean
         Get
             ' True only for 1 to 9; the lowest priority, 10, counts as no priority.
-            HasPriority = Priority >= 1 And Priority < N_LowestPriority
+            HasPriority = Priority >= N_HighestPriority And Priority < N_LowestPriority
         End Get
     End Property
     Friend Property Priority As Integer
@@ -346,7 +346,7 @@ Friend Class clsVCO
             ' not set and falls back to the raw priority. For example, explicit 10 with raw 3
             ' returns 3, and explicit 4 with raw 3 returns 4. So an explicit lowest priority
             ' cannot override a higher raw one.
-            If i__Priority >= 1 And i__Priority < N_LowestPriority Then
+            If i__Priority >= N_HighestPriority And i__Priority < N_LowestPriority Then
                 Priority = i__Priority
             Else
                 Priority = i__PriorityRaw
@@ -815,13 +815,13 @@ Friend Class clsVCO
         sb__ValueList.Append(s_Value)
     End Sub
 
-    Friend Sub SQLImport(ByRef o_DataReader As SQLite.SQLiteDataReader, ByRef s_ColumnNames() As String, Optional i_OrderColumnOrdinal As Integer = -99999)
+    Friend Sub SQLImport(ByRef o_DataReader As SQLite.SQLiteDataReader, ByRef s_ColumnNames() As String, Optional i_OrderColumnOrdinal As Integer = N_NoIndex)
         Dim s_OrderColumnName As String = String.Empty
 
-        ' -99999 means no ordering column, so every column of the row is imported. Otherwise only
+        ' N_NoIndex means no ordering column, so every column of the row is imported. Otherwise only
         ' the ordering column is imported, plus the columns it depends on. s_ColumnNames must be
         ' in reader ordinal order, because names are looked up by ordinal.
-        If i_OrderColumnOrdinal <> -99999 Then
+        If i_OrderColumnOrdinal <> N_NoIndex Then
             'Get data only from that column.
             Me.OrderingColumnName = s_ColumnNames(i_OrderColumnOrdinal)
 
@@ -1310,7 +1310,7 @@ Friend Class clsVCO
             If Not o_DataReader.IsDBNull(i_Ordinal) Then g_Data = o_DataReader.GetGuid(i_Ordinal)
             SQLValidateField = Me.SubprojectGuid = g_Data
         Case "vco_percent".ToUpper
-            Dim i_Data As Integer = -1
+            Dim i_Data As Integer = N_DefPercentComplete
             If Not o_DataReader.IsDBNull(i_Ordinal) Then i_Data = o_DataReader.GetInt32(i_Ordinal)
             SQLValidateField = Me.PercentComplete = i_Data
         Case "vco_priority".ToUpper

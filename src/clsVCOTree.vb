@@ -98,7 +98,7 @@ Friend Class clsVCOTree
                                 o__LeafVCOs.Add(i_VCOID, New clsVCO(Nothing, o__Assets))
                             End If
                             o_VCO = o__LeafVCOs(i_VCOID)
-                            o_VCO.SQLImport(o_DataReader, s_ColumnNames, -99999)
+                            o_VCO.SQLImport(o_DataReader, s_ColumnNames, N_NoIndex)
                             b_Visible = Not b_HasAstColumns OrElse f_ReadInt32Column(o_DataReader, "ast_id") = f_ReadInt32Column(o_DataReader, "ast_idm")
                             ' The same item can appear once under each group node. Under one
                             ' node a repeated row only updates visibility, so the last such

@@ -1283,7 +1283,7 @@ NextProperty:
         'First column always blank here: the parameter-renderer for the dataview.
         s_ColumnRow &= "<tr>"
         ' Column 0 appears only in the header row, which spans the other columns.
-        For i_EnumIndex As Integer = 1 To i_EnumUBound
+        For i_EnumIndex As Integer = enumDVN.Type To i_EnumUBound
             'Anything bound to the first ordinal position will render the whole row.
             s_ColumnRow &= "<td valign=""top"">" & "{" & i_EnumIndex.ToString & "}" & "</td>"
         Next i_EnumIndex
@@ -1294,16 +1294,16 @@ NextProperty:
 
         ReDim a_DataArray(i_EnumUBound)
         If s_Header.Length > 0 Then
-            a_DataArray(0) = String.Format("<b>{0}</b>", s_Header)
+            a_DataArray(enumDVN.Header) = String.Format("<b>{0}</b>", s_Header)
             ' These indices must match the enumDVN order.
-            a_DataArray(1) = String.Format("<b>{0}</b>", "Type")
-            a_DataArray(2) = String.Format("<b>{0}</b>", "Blocked")
-            a_DataArray(3) = String.Format("<b>{0}</b>", "Excluded")
-            a_DataArray(4) = String.Format("<b>{0}</b>", "IsViable")
-            a_DataArray(5) = String.Format("<b>{0}</b>", "VCO Name")
-            a_DataArray(6) = String.Format("<b>{0}</b>", "VCO Guid")
-            a_DataArray(7) = String.Format("<b>{0}</b>", "Parent Wrapper")
-            a_DataArray(8) = String.Format("<b>{0}</b>", "Child Wrappers")
+            a_DataArray(enumDVN.Type) = String.Format("<b>{0}</b>", "Type")
+            a_DataArray(enumDVN.IsBlocked) = String.Format("<b>{0}</b>", "Blocked")
+            a_DataArray(enumDVN.IsExcluded) = String.Format("<b>{0}</b>", "Excluded")
+            a_DataArray(enumDVN.IsViable) = String.Format("<b>{0}</b>", "IsViable")
+            a_DataArray(enumDVN.Name) = String.Format("<b>{0}</b>", "VCO Name")
+            a_DataArray(enumDVN.Guid) = String.Format("<b>{0}</b>", "VCO Guid")
+            a_DataArray(enumDVN.Parent) = String.Format("<b>{0}</b>", "Parent Wrapper")
+            a_DataArray(enumDVN.Children) = String.Format("<b>{0}</b>", "Child Wrappers")
             sb_Dump.AppendLine(String.Format(s_dataRow, a_DataArray))
         End If
 

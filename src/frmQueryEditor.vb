@@ -126,37 +126,37 @@ Friend Class frmQueryEditor
         String.Format("({0} not null)", "vco_project"), "Project member", _
         String.Format("({0} is null)", "vco_subproject"), "Subproject: none", _
         String.Format("({0} not null)", "vco_subproject"), "Subproject member", _
-        String.Format("({0} = {1})", "vco_type", (4).ToString), String.Format("{0} is Project", "vco_type"), _
-        String.Format("({0} = {1})", "vco_type", (3).ToString), String.Format("{0} is Subproject", "vco_type"), _
-        String.Format("({0} in ({1}, {2}))", "vco_type", (4).ToString, (3).ToString), String.Format("{0} is Project or Subproject", "vco_type"), _
-        String.Format("({0} in ({1}, {2}))", "vco_type", (1).ToString, (2).ToString), String.Format("{0} not a Project or Subproject", "vco_type"), _
+        String.Format("({0} = {1})", "vco_type", CInt(clsVCO.enumVCOType.vct_Project).ToString), String.Format("{0} is Project", "vco_type"), _
+        String.Format("({0} = {1})", "vco_type", CInt(clsVCO.enumVCOType.vct_Subproject).ToString), String.Format("{0} is Subproject", "vco_type"), _
+        String.Format("({0} in ({1}, {2}))", "vco_type", CInt(clsVCO.enumVCOType.vct_Project).ToString, CInt(clsVCO.enumVCOType.vct_Subproject).ToString), String.Format("{0} is Project or Subproject", "vco_type"), _
+        String.Format("({0} in ({1}, {2}))", "vco_type", CInt(clsVCO.enumVCOType.vct_Journal).ToString, CInt(clsVCO.enumVCOType.vct_Action).ToString), String.Format("{0} not a Project or Subproject", "vco_type"), _
         "", "SQL for Contact assets", _
-        String.Format("(({0} = {1}) and ({2} = {3}) and ({4} like '{5}'))", "ast_type", (120).ToString, "ast_role", (221).ToString, "ast_name", My.Resources.T_AssetNameMyName), "Is owned by me (primary)", _
-        String.Format("(exists (select {0} from {2} where ({2}.{3} = {4}) and ({2}.{5} = {6}) and ({2}.{7} like '{8}') and ({2}.{9} = {1}.{9}) and ({2}.{10} = {1}.{10})))", "vco_pk", "v1", "v2", "ast_type", (120).ToString, "ast_role", (221).ToString, "ast_name", My.Resources.T_AssetNameMyName, "vco_guid", "sd_id"), "Is owned by me (secondary)", _
-        String.Format("(exists (select {0} from {2} where ({2}.{3} = {4}) and ({2}.{5} = {6}) and ({2}.{7} like '{8}') and ({2}.{9} = {1}.{9}) and ({2}.{10} = {1}.{10})))", "vco_pk", "v1", "v2", "ast_type", (120).ToString, "ast_role", (222).ToString, "ast_name", My.Resources.T_AssetNameMyName, "vco_guid", "sd_id"), "Is provided by me (secondary)", _
-        String.Format("(exists (select {0} from {2} where ({2}.{3} = {4}) and ({2}.{5} = {6}) and ({2}.{7} like '{8}') and ({2}.{9} = {1}.{9}) and ({2}.{10} = {1}.{10})))", "vco_pk", "v1", "v2", "ast_type", (120).ToString, "ast_role", (223).ToString, "ast_name", My.Resources.T_AssetNameMyName, "vco_guid", "sd_id"), "Is managed by me (secondary)", _
-        String.Format("({0} = {1})", "ast_type", (120).ToString), "Asset is a Contact (primary)", _
-        String.Format("({0} = {1})", "ast_role", (220).ToString), String.Format("{0} is Activity Partner", "ast_role"), _
-        String.Format("({0} = {1})", "ast_role", (221).ToString), String.Format("{0} is Activity Owner", "ast_role"), _
-        String.Format("({0} = {1})", "ast_role", (222).ToString), String.Format("{0} is Activity Provider", "ast_role"), _
-        String.Format("({0} = {1})", "ast_role", (223).ToString), String.Format("{0} is Activity Manager", "ast_role"), _
-        String.Format("(({0} = {1}) and ({2} = {3}))", "ast_type", (120).ToString, "ast_role", (221).ToString), "Has Activity Owner (primary)", _
-        String.Format("(exists (select {0} from {2} where ({2}.{3} = {4}) and ({2}.{5} = {6}) and ({2}.{7} = {1}.{7}) and ({2}.{8} = {1}.{8})))", "vco_pk", "v1", "v2", "ast_type", (120).ToString, "ast_role", (221).ToString, "vco_guid", "sd_id"), "Has Activity Owner (secondary)", _
-        String.Format("(({0} = {1}) and ({2} = {3}))", "ast_type", (120).ToString, "ast_role", (222).ToString), "Has Activity Provider (primary)", _
-        String.Format("(exists (select {0} from {2} where ({2}.{3} = {4}) and ({2}.{5} = {6}) and ({2}.{7} = {1}.{7}) and ({2}.{8} = {1}.{8})))", "vco_pk", "v1", "v2", "ast_type", (120).ToString, "ast_role", (222).ToString, "vco_guid", "sd_id"), "Has Activity Provider (secondary)", _
-        String.Format("(({0} = {1}) and ({2} = {3}))", "ast_type", (120).ToString, "ast_role", (223).ToString), "Has Activity Manager (primary)", _
-        String.Format("(exists (select {0} from {2} where ({2}.{3} = {4}) and ({2}.{5} = {6}) and ({2}.{7} = {1}.{7}) and ({2}.{8} = {1}.{8})))", "vco_pk", "v1", "v2", "ast_type", (120).ToString, "ast_role", (223).ToString, "vco_guid", "sd_id"), "Has Activity Manager (secondary)", _
+        String.Format("(({0} = {1}) and ({2} = {3}) and ({4} like '{5}'))", "ast_type", CInt(clsAsset.enumType.ast_Contact).ToString, "ast_role", CInt(clsAsset.enumRole.asr_ActivityOwner).ToString, "ast_name", My.Resources.T_AssetNameMyName), "Is owned by me (primary)", _
+        String.Format("(exists (select {0} from {2} where ({2}.{3} = {4}) and ({2}.{5} = {6}) and ({2}.{7} like '{8}') and ({2}.{9} = {1}.{9}) and ({2}.{10} = {1}.{10})))", "vco_pk", "v1", "v2", "ast_type", CInt(clsAsset.enumType.ast_Contact).ToString, "ast_role", CInt(clsAsset.enumRole.asr_ActivityOwner).ToString, "ast_name", My.Resources.T_AssetNameMyName, "vco_guid", "sd_id"), "Is owned by me (secondary)", _
+        String.Format("(exists (select {0} from {2} where ({2}.{3} = {4}) and ({2}.{5} = {6}) and ({2}.{7} like '{8}') and ({2}.{9} = {1}.{9}) and ({2}.{10} = {1}.{10})))", "vco_pk", "v1", "v2", "ast_type", CInt(clsAsset.enumType.ast_Contact).ToString, "ast_role", CInt(clsAsset.enumRole.asr_ActivityProvider).ToString, "ast_name", My.Resources.T_AssetNameMyName, "vco_guid", "sd_id"), "Is provided by me (secondary)", _
+        String.Format("(exists (select {0} from {2} where ({2}.{3} = {4}) and ({2}.{5} = {6}) and ({2}.{7} like '{8}') and ({2}.{9} = {1}.{9}) and ({2}.{10} = {1}.{10})))", "vco_pk", "v1", "v2", "ast_type", CInt(clsAsset.enumType.ast_Contact).ToString, "ast_role", CInt(clsAsset.enumRole.asr_ActivityManager).ToString, "ast_name", My.Resources.T_AssetNameMyName, "vco_guid", "sd_id"), "Is managed by me (secondary)", _
+        String.Format("({0} = {1})", "ast_type", CInt(clsAsset.enumType.ast_Contact).ToString), "Asset is a Contact (primary)", _
+        String.Format("({0} = {1})", "ast_role", CInt(clsAsset.enumRole.asr_ActivityPartner).ToString), String.Format("{0} is Activity Partner", "ast_role"), _
+        String.Format("({0} = {1})", "ast_role", CInt(clsAsset.enumRole.asr_ActivityOwner).ToString), String.Format("{0} is Activity Owner", "ast_role"), _
+        String.Format("({0} = {1})", "ast_role", CInt(clsAsset.enumRole.asr_ActivityProvider).ToString), String.Format("{0} is Activity Provider", "ast_role"), _
+        String.Format("({0} = {1})", "ast_role", CInt(clsAsset.enumRole.asr_ActivityManager).ToString), String.Format("{0} is Activity Manager", "ast_role"), _
+        String.Format("(({0} = {1}) and ({2} = {3}))", "ast_type", CInt(clsAsset.enumType.ast_Contact).ToString, "ast_role", CInt(clsAsset.enumRole.asr_ActivityOwner).ToString), "Has Activity Owner (primary)", _
+        String.Format("(exists (select {0} from {2} where ({2}.{3} = {4}) and ({2}.{5} = {6}) and ({2}.{7} = {1}.{7}) and ({2}.{8} = {1}.{8})))", "vco_pk", "v1", "v2", "ast_type", CInt(clsAsset.enumType.ast_Contact).ToString, "ast_role", CInt(clsAsset.enumRole.asr_ActivityOwner).ToString, "vco_guid", "sd_id"), "Has Activity Owner (secondary)", _
+        String.Format("(({0} = {1}) and ({2} = {3}))", "ast_type", CInt(clsAsset.enumType.ast_Contact).ToString, "ast_role", CInt(clsAsset.enumRole.asr_ActivityProvider).ToString), "Has Activity Provider (primary)", _
+        String.Format("(exists (select {0} from {2} where ({2}.{3} = {4}) and ({2}.{5} = {6}) and ({2}.{7} = {1}.{7}) and ({2}.{8} = {1}.{8})))", "vco_pk", "v1", "v2", "ast_type", CInt(clsAsset.enumType.ast_Contact).ToString, "ast_role", CInt(clsAsset.enumRole.asr_ActivityProvider).ToString, "vco_guid", "sd_id"), "Has Activity Provider (secondary)", _
+        String.Format("(({0} = {1}) and ({2} = {3}))", "ast_type", CInt(clsAsset.enumType.ast_Contact).ToString, "ast_role", CInt(clsAsset.enumRole.asr_ActivityManager).ToString), "Has Activity Manager (primary)", _
+        String.Format("(exists (select {0} from {2} where ({2}.{3} = {4}) and ({2}.{5} = {6}) and ({2}.{7} = {1}.{7}) and ({2}.{8} = {1}.{8})))", "vco_pk", "v1", "v2", "ast_type", CInt(clsAsset.enumType.ast_Contact).ToString, "ast_role", CInt(clsAsset.enumRole.asr_ActivityManager).ToString, "vco_guid", "sd_id"), "Has Activity Manager (secondary)", _
         "", "SQL for Tag Assets", _
-            String.Format("{0} = {1}", "ast_type", (110).ToString), "Asset is a Tag (primary)", _
-            String.Format("{0} = {1}", "ast_type", (130).ToString), "Has a Hyperlink (primary)", _
-            String.Format("{0} = {1}", "ast_type", (140).ToString), "Is a Query (primary)", _
-            String.Format("(({0} = {1}) and ({2} like '{3}'))", "ast_type", (110).ToString, "ast_name", "tag name"), "Has named tag (primary)", _
+            String.Format("{0} = {1}", "ast_type", CInt(clsAsset.enumType.ast_Tag).ToString), "Asset is a Tag (primary)", _
+            String.Format("{0} = {1}", "ast_type", CInt(clsAsset.enumType.ast_Hyperlink).ToString), "Has a Hyperlink (primary)", _
+            String.Format("{0} = {1}", "ast_type", CInt(clsAsset.enumType.ast_Query).ToString), "Is a Query (primary)", _
+            String.Format("(({0} = {1}) and ({2} like '{3}'))", "ast_type", CInt(clsAsset.enumType.ast_Tag).ToString, "ast_name", "tag name"), "Has named tag (primary)", _
             String.Format("exists (select {0} from {2} where ({2}.{3} in ({4})) and ({2}.{5} like '{6}') and ({2}.{7} = {1}.{7}) and ({2}.{8} = {1}.{8}))", "vco_pk", "v1", _
-            "v2", "ast_type", (110).ToString, "ast_name", "tag name", "vco_guid", "sd_id"), "Has named tag (secondary)", _
-            String.Format("(({0} = {1}) and ({2} like '{3}'))", "ast_type", (110).ToString, "ast_group", My.Resources.T_AssetNameAreas), "Has an Area asset", _
-            String.Format("(not exists (select {0} from {2} where ({2}.{3} = {4}) and ({2}.{5} like '{6}') and ({2}.{7} = {1}.{7}) and ({2}.{8} = {1}.{8})))", "vco_pk", "v1", "v2", "ast_type", (110).ToString, "ast_group", My.Resources.T_AssetNameAreas, "vco_guid", "sd_id"), "Has no Area", _
-            String.Format("(({0} = {1}) and ({2} like '{3}'))", "ast_type", (110).ToString, "ast_group", My.Resources.T_AssetNameContexts), "Has a Context asset", _
-            String.Format("(not exists (select {0} from {2} where ({2}.{3} = {4}) and ({2}.{5} like '{6}') and ({2}.{7} = {1}.{7}) and ({2}.{8} = {1}.{8})))", "vco_pk", "v1", "v2", "ast_type", (110).ToString, "ast_group", My.Resources.T_AssetNameContexts, "vco_guid", "sd_id"), "Has no Context"}
+            "v2", "ast_type", CInt(clsAsset.enumType.ast_Tag).ToString, "ast_name", "tag name", "vco_guid", "sd_id"), "Has named tag (secondary)", _
+            String.Format("(({0} = {1}) and ({2} like '{3}'))", "ast_type", CInt(clsAsset.enumType.ast_Tag).ToString, "ast_group", My.Resources.T_AssetNameAreas), "Has an Area asset", _
+            String.Format("(not exists (select {0} from {2} where ({2}.{3} = {4}) and ({2}.{5} like '{6}') and ({2}.{7} = {1}.{7}) and ({2}.{8} = {1}.{8})))", "vco_pk", "v1", "v2", "ast_type", CInt(clsAsset.enumType.ast_Tag).ToString, "ast_group", My.Resources.T_AssetNameAreas, "vco_guid", "sd_id"), "Has no Area", _
+            String.Format("(({0} = {1}) and ({2} like '{3}'))", "ast_type", CInt(clsAsset.enumType.ast_Tag).ToString, "ast_group", My.Resources.T_AssetNameContexts), "Has a Context asset", _
+            String.Format("(not exists (select {0} from {2} where ({2}.{3} = {4}) and ({2}.{5} like '{6}') and ({2}.{7} = {1}.{7}) and ({2}.{8} = {1}.{8})))", "vco_pk", "v1", "v2", "ast_type", CInt(clsAsset.enumType.ast_Tag).ToString, "ast_group", My.Resources.T_AssetNameContexts, "vco_guid", "sd_id"), "Has no Context"}
 
     Private s__OrderbyText As String = String.Empty
     Private o__InsertOrderbyItems As New List(Of clsSQLCBOItem)

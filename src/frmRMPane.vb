@@ -421,19 +421,19 @@ Partial Friend Class frmRMPane
         Else
 
             ' blank icon & value
-            cboVCOType.Items.Add(New clsTaskCBOItem(String.Empty, 0.ToString))
+            cboVCOType.Items.Add(New clsTaskCBOItem(String.Empty, CInt(clsVCO.enumVCOType.vct_None).ToString))
             Utilities.f_AddBitmapToImageList(o__ImageListVCOType, True, My.Resources.T_TreeviewIconNoValue)
 
-            cboVCOType.Items.Add(New clsTaskCBOItem(My.Resources.T_colProjTypeJournal, 1.ToString))
+            cboVCOType.Items.Add(New clsTaskCBOItem(My.Resources.T_colProjTypeJournal, CInt(clsVCO.enumVCOType.vct_Journal).ToString))
             Utilities.f_AddBitmapToImageList(o__ImageListVCOType, True, My.Resources.T_TreeviewIconJournal)
 
-            cboVCOType.Items.Add(New clsTaskCBOItem(My.Resources.T_colProjTypeAction, 2.ToString))
+            cboVCOType.Items.Add(New clsTaskCBOItem(My.Resources.T_colProjTypeAction, CInt(clsVCO.enumVCOType.vct_Action).ToString))
             Utilities.f_AddBitmapToImageList(o__ImageListVCOType, True, My.Resources.T_TreeviewIconAction)
 
-            cboVCOType.Items.Add(New clsTaskCBOItem(My.Resources.T_colProjTypeProject, 4.ToString))
+            cboVCOType.Items.Add(New clsTaskCBOItem(My.Resources.T_colProjTypeProject, CInt(clsVCO.enumVCOType.vct_Project).ToString))
             Utilities.f_AddBitmapToImageList(o__ImageListVCOType, True, My.Resources.T_TreeviewIconProject)
 
-            cboVCOType.Items.Add(New clsTaskCBOItem(My.Resources.T_colProjTypeSubproject, 3.ToString))
+            cboVCOType.Items.Add(New clsTaskCBOItem(My.Resources.T_colProjTypeSubproject, CInt(clsVCO.enumVCOType.vct_Subproject).ToString))
             Utilities.f_AddBitmapToImageList(o__ImageListVCOType, True, My.Resources.T_TreeviewIconSubproject)
 
         End If
@@ -460,7 +460,7 @@ Partial Friend Class frmRMPane
             ConnectFunctions.o_E.ReadVCOType(m__SelectedTopics, b_TaskFound, b_Enabled, e_VCOType)
 
             With cboVCOType
-                If b_TaskFound And Not e_VCOType = 0 Then
+                If b_TaskFound And Not e_VCOType = clsVCO.enumVCOType.vct_None Then
                     Dim s_VCOType As String = CType(e_VCOType, Integer).ToString
                     For I_ItemIndex As Integer = 0 To .Items.Count - 1
                         If (CType(.Items(I_ItemIndex), clsTaskCBOItem)).ValueText = s_VCOType Then
@@ -520,13 +520,13 @@ Partial Friend Class frmRMPane
             lblCommitted.Enabled = False
         Else
 
-            cboCommitted.Items.Add(New clsTaskCBOItem(My.Resources.T_colCommittedDefault, (-2).ToString))
+            cboCommitted.Items.Add(New clsTaskCBOItem(My.Resources.T_colCommittedDefault, CInt(TriState.UseDefault).ToString))
             Utilities.f_AddBitmapToImageList(o__ImageListCommitted, True, My.Resources.T_TreeviewIconNoValue)
 
-            cboCommitted.Items.Add(New clsTaskCBOItem(My.Resources.T_colCommitted1, (-1).ToString))
+            cboCommitted.Items.Add(New clsTaskCBOItem(My.Resources.T_colCommitted1, CInt(TriState.True).ToString))
             Utilities.f_AddBitmapToImageList(o__ImageListCommitted, True, My.Resources.T_TreeviewIconCommitted1)
 
-            cboCommitted.Items.Add(New clsTaskCBOItem(My.Resources.T_colCommitted0, (0).ToString))
+            cboCommitted.Items.Add(New clsTaskCBOItem(My.Resources.T_colCommitted0, CInt(TriState.False).ToString))
             Utilities.f_AddBitmapToImageList(o__ImageListCommitted, True, My.Resources.T_TreeviewIconCommitted0)
 
         End If

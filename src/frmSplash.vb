@@ -138,9 +138,9 @@ Public Class frmSplash
   End Sub
   '------------------------------------------------------------------------------
   Private Sub p_ConsumeF1Key(ByRef o_KeyEventArgs As KeyEventArgs) 'Consume F1 key
-    ' 112 is the key code for F1. KeyPreview lets the form see it before the focused control, and
+    ' KeyPreview lets the form see F1 before the focused control, and
     ' Handled stops the key going any further.
-    If o_KeyEventArgs.KeyValue = 112 Then p_MyHelp() : o_KeyEventArgs.Handled = True
+    If o_KeyEventArgs.KeyValue = Keys.F1 Then p_MyHelp() : o_KeyEventArgs.Handled = True
   End Sub
   '------------------------------------------------------------------------------
   Private Sub p_Help_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnHelp.Click
