@@ -48,7 +48,7 @@ Module Ribbon
     Private m_BtnActivityAdd As Control = Nothing
     Private WithEvents m_CmdActivityAdd As Command
 
-    Private m_BtnActionInsert As Control = Nothing
+    Private m_BtnActivityInsert As Control = Nothing
     Private WithEvents m_CmdActivityInsert As Command
 
     Private m_BtnActivityAction As Control = Nothing
@@ -210,7 +210,7 @@ Module Ribbon
                 p_AddButton(m_CmdActivityEdit1, My.Resources.T_BtnActivityEditCaption, My.Resources.T_BtnActivityEditImage, My.Resources.T_BtnActivityEditTip, False, m_GrpActivity, 0, Nothing, m_BtnActivityEdit1, False)
                 p_AddButton(m_CmdActivityFinish1, My.Resources.T_BtnActivityFinishCaption, My.Resources.T_BtnActivityFinishImage, My.Resources.T_BtnActivityFinishTip, False, m_GrpActivity, 0, Nothing, m_BtnActivityFinish1, False)
                 p_AddButton(m_CmdActivityAdd, My.Resources.T_BtnActivityAddCaption, My.Resources.T_BtnActivityAddImage, My.Resources.T_BtnActivtyAddTip, False, m_GrpActivity, 0, Nothing, m_BtnActivityAdd, False)
-                p_AddButton(m_CmdActivityInsert, My.Resources.T_BtnActivityInsertCaption, My.Resources.T_BtnActivityInsertImage, My.Resources.T_BtnActivityInsertTip, False, m_GrpActivity, 0, Nothing, m_BtnActionInsert, False)
+                p_AddButton(m_CmdActivityInsert, My.Resources.T_BtnActivityInsertCaption, My.Resources.T_BtnActivityInsertImage, My.Resources.T_BtnActivityInsertTip, False, m_GrpActivity, 0, Nothing, m_BtnActivityInsert, False)
                 p_AddButton(m_CmdActivityAction, My.Resources.T_BtnActivityActionCaption, My.Resources.T_BtnActivityActionImage, My.Resources.T_BtnActivityActionTip, False, m_GrpActivity, 0, Nothing, m_BtnActivityAction, False)
                 p_AddButton(m_CmdActivityProject, My.Resources.T_BtnActivityProjectCaption, My.Resources.T_BtnActivityProjectImage, My.Resources.T_BtnActivityProjectTip, False, m_GrpActivity, 0, Nothing, m_BtnActivityProject, False)
                 p_AddButton(m_CmdActivitySubproject, My.Resources.T_BtnActivitySubprojectCaption, My.Resources.T_BtnActivitySubprojectImage, My.Resources.T_BtnActivitySubprojectTip, False, m_GrpActivity, 0, Nothing, m_BtnActivitySubproject, False)
@@ -338,7 +338,7 @@ Module Ribbon
         p_DestroyCommand(m_CmdActivityFinish1)
         p_DestroyButton(m_BtnActivityAdd)
         p_DestroyCommand(m_CmdActivityAdd)
-        p_DestroyButton(m_BtnActionInsert)
+        p_DestroyButton(m_BtnActivityInsert)
         p_DestroyCommand(m_CmdActivityInsert)
         p_DestroyButton(m_BtnActivityAction)
         p_DestroyCommand(m_CmdActivityAction)

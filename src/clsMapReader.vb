@@ -146,7 +146,7 @@ Friend Class clsMapReader
 	Friend Const T_XmlAN_Name As String = "Name"
 	Friend Const T_XmlEN_IconMarkers As String = T_XmlNSP_Application & ":IconMarkers"
 	Friend Const T_XmlEN_IconMarker As String = T_XmlNSP_Application & ":IconMarker"
-	Friend Const T_XmlEN_OneStockIon As String = T_XmlNSP_Application & ":OneStockIcon"
+	Friend Const T_XmlEN_OneStockIcon As String = T_XmlNSP_Application & ":OneStockIcon"
 	Friend Const T_XmlAV_StockIcon2 As String = T_XmlNSP_Application & ":StockIconMarker"
 	Friend Const T_XmlAV_CustomIcon2 As String = T_XmlNSP_Application & ":CustomIconMarker"
 	Friend Const T_XmlEN_OneCustomIcon As String = T_XmlNSP_Application & ":OneCustomIcon"
@@ -905,7 +905,7 @@ Friend Class clsMapReader
 									col_XMLDataContextStack.Push(enumXMLDataContext.xdc_TextLabelMarker)
 									s_TLItem = String.Empty : s_IconType = String.Empty : e_TLInheritBlocked = clsAsset.enumRole.asr_None : s_IconURN = String.Empty : s_ImageType = String.Empty : s_ImageData = String.Empty
 								End If
-							Case T_XmlEN_OneStockIon
+							Case T_XmlEN_OneStockIcon
 								e_XMLDataContext = CType(col_XMLDataContextStack.Peek, enumXMLDataContext)
 
 								If e_XMLDataContext = enumXMLDataContext.xdc_IconMarker Then

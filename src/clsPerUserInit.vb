@@ -209,7 +209,7 @@ Friend Class clsPerUserInit
     ''' Each library folder gets its own subfolder named after the application. Application files go
     ''' directly into AppDataFolder.
     ''' </summary>
-    Private Function f_DestLibraySubDir(ByVal e_MmDirectory As MmDirectory, ByVal b_Verbose As Boolean) As String
+    Private Function f_DestLibrarySubDir(ByVal e_MmDirectory As MmDirectory, ByVal b_Verbose As Boolean) As String
         '   return the path to the specified data subfolder for this application's initialisation files
         Dim s_Result As String = String.Empty
         Select Case e_MmDirectory
@@ -263,7 +263,7 @@ Friend Class clsPerUserInit
         Dim b_OK As Boolean = False
         Try
             Dim s_SourceSubDir As String = f_SourcePackageSubDir(e_MmDirectory)
-            Dim s_DestSubDir As String = f_DestLibraySubDir(e_MmDirectory, False)
+            Dim s_DestSubDir As String = f_DestLibrarySubDir(e_MmDirectory, False)
             If b_Installing Then
                 If s_SourceSubDir.Length > 0 Then
                     If s_DestSubDir.Length > 0 Then

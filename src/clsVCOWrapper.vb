@@ -398,8 +398,8 @@ DoFunctionals:
             Me.VCO.NextAction = True
             If Me.VCO.HasTaskPredecessorGuids Then
                 Dim o_Predecessor As clsVCO
-                For Each g_Postdecessor As Guid In Me.VCO.TaskPredecessorGuids
-                    o_Predecessor = o_Wrappers.Item(g_Postdecessor).VCO
+                For Each g_Predecessor As Guid In Me.VCO.TaskPredecessorGuids
+                    o_Predecessor = o_Wrappers.Item(g_Predecessor).VCO
                     ' An incomplete predecessor holds this task back unless one of two things is
                     ' true. Either this task is committed and the predecessor is explicitly
                     ' uncommitted, or both have a priority and this task's number is lower. For
@@ -421,7 +421,7 @@ DoFunctionals:
                         Exit For
                     End If
                     o_Predecessor = Nothing
-                Next g_Postdecessor
+                Next g_Predecessor
             End If
             'Note that incomplete milestones don't have next action either.
         End If
@@ -617,13 +617,13 @@ DoFunctionals:
                             ' call form that inheritance uses.
                             If Not .VCOAssets.GetList(o_MyPartners, clsAsset.enumRole.asr_ActivityPartner, TriState.True, clsAsset.enumType.ast_Contact, clsAsset.enumFormat.asf_None, TriState.UseDefault) Then
                                 'Private document and no partners -> create new My Map Resource and make it the partner.
-                                Dim i_NewApartner As Integer = .VCOAssets.Add( _
+                                Dim i_NewPartnerID As Integer = .VCOAssets.Add( _
                                         clsAsset.enumRole.asr_ActivityPartner, False, _
                                         clsAsset.enumType.ast_Contact, _
                                         clsAsset.enumFormat.asf_MindManagerResource, _
                                         False, ConnectFunctions.o_G.Options.MyName, "", _
                                         ConnectFunctions.o_G.Options.MyName, "", "")
-                                .VCOAssets.Add(i_NewApartner, clsAsset.enumRole.asr_ActivityPartner, False)
+                                .VCOAssets.Add(i_NewPartnerID, clsAsset.enumRole.asr_ActivityPartner, False)
                             End If
                         Else
                             'Shared documents don't require partners where there are no explicit partners assigned.

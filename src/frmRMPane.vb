@@ -35,7 +35,7 @@ Partial Friend Class frmRMPane
     Private o__LocalAreas As List(Of String) = Nothing
     Private m__AreasGroup As Mindjet.MindManager.Interop.MapMarkerGroup = Nothing
 
-    Private o__RefreshabledMap As clsMap = Nothing
+    Private o__RefreshableMap As clsMap = Nothing
 
 
 #Region "Initialisation"
@@ -277,10 +277,10 @@ Partial Friend Class frmRMPane
     ''' </summary>
     Friend Property RefreshableMap() As clsMap
         Get
-            Return o__RefreshabledMap
+            Return o__RefreshableMap
         End Get
         Set(ByVal value As clsMap)
-            o__RefreshabledMap = value
+            o__RefreshableMap = value
             p_InitToolstrip()
         End Set
     End Property
@@ -558,9 +558,9 @@ Partial Friend Class frmRMPane
                 ' A UseDefault reading skips the search, so the combo shows no selection rather
                 ' than the "default" item.
                 If b_TaskFound And Not e_Committed = TriState.UseDefault Then
-                    Dim s_Commtted As String = CType(e_Committed, Integer).ToString
+                    Dim s_Committed As String = CType(e_Committed, Integer).ToString
                     For I_ItemIndex As Integer = 0 To .Items.Count - 1
-                        If (CType(.Items(I_ItemIndex), clsTaskCBOItem)).ValueText = s_Commtted Then
+                        If (CType(.Items(I_ItemIndex), clsTaskCBOItem)).ValueText = s_Committed Then
                             i_CBOIndex = I_ItemIndex
                             Exit For
                         End If
@@ -2664,8 +2664,8 @@ Partial Friend Class frmRMPane
     End Sub
 
     Private Sub lblTreeview_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles lblTreeview.Click
-        If o__RefreshabledMap IsNot Nothing Then
-            o__RefreshabledMap.Document.Activate()
+        If o__RefreshableMap IsNot Nothing Then
+            o__RefreshableMap.Document.Activate()
         End If
     End Sub
 
