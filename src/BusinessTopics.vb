@@ -557,15 +557,15 @@ Module BusinessTopics
         p_WriteIntegerAttribute(m_Topic, T_AttrDialogHeight, i_Height)
         p_WriteIntegerAttribute(m_Topic, T_AttrDialogWidth, i_Width)
     End Sub
-    Private Function f_ReadIntegerAttribute(ByVal m_Topic As Mindjet.MindManager.Interop.Topic, ByVal T_AttrName As String, ByVal i_Default As Integer) As Integer
+    Private Function f_ReadIntegerAttribute(ByVal m_Topic As Mindjet.MindManager.Interop.Topic, ByVal s_AttrName As String, ByVal i_Default As Integer) As Integer
         Dim i_Value As Integer = i_Default
-        If m_Topic.HasAttributesNamespace("http://www.peldelix.com/resultsmanager/3") AndAlso m_Topic.Attributes("http://www.peldelix.com/resultsmanager/3").HasAttribute(T_AttrName) Then
-            If Not Integer.TryParse(m_Topic.Attributes("http://www.peldelix.com/resultsmanager/3").GetAttributeValue(T_AttrName), i_Value) Then i_Value = i_Default
+        If m_Topic.HasAttributesNamespace("http://www.peldelix.com/resultsmanager/3") AndAlso m_Topic.Attributes("http://www.peldelix.com/resultsmanager/3").HasAttribute(s_AttrName) Then
+            If Not Integer.TryParse(m_Topic.Attributes("http://www.peldelix.com/resultsmanager/3").GetAttributeValue(s_AttrName), i_Value) Then i_Value = i_Default
         End If
         Return i_Value
     End Function
-    Private Sub p_WriteIntegerAttribute(ByVal m_Topic As Mindjet.MindManager.Interop.Topic, ByVal T_AttrName As String, ByVal i_AttrValue As Integer)
-        m_Topic.Attributes("http://www.peldelix.com/resultsmanager/3").SetAttributeValue(T_AttrName, XmlConvert.ToString(i_AttrValue))
+    Private Sub p_WriteIntegerAttribute(ByVal m_Topic As Mindjet.MindManager.Interop.Topic, ByVal s_AttrName As String, ByVal i_AttrValue As Integer)
+        m_Topic.Attributes("http://www.peldelix.com/resultsmanager/3").SetAttributeValue(s_AttrName, XmlConvert.ToString(i_AttrValue))
     End Sub
 #End Region
 

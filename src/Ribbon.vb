@@ -666,9 +666,9 @@ Module Ribbon
     ''' while the module is loaded.
     ''' </summary>
     Private Function f_CommandCount() As String
-        Static w As Integer = 0
-        w += 1
-        Return w.ToString
+        Static i_Count As Integer = 0
+        i_Count += 1
+        Return i_Count.ToString
     End Function
 
     ' TO extract part of tip to use as command undo caption
@@ -1342,9 +1342,9 @@ Module Ribbon
         If o_Map IsNot Nothing AndAlso
         f_IsSavedMap(o_Map.Document, True) AndAlso
         o_Map.HasUnpublishedEdits Then
-            Dim sourced As String = o_Map.Document.FullName
+            Dim s_DocumentPath As String = o_Map.Document.FullName
             If Not b_Preauthorised Then
-                b_Preauthorised = (MsgBox(String.Format("Publish updates from map" & vbCrLf & "{0}?", sourced), _
+                b_Preauthorised = (MsgBox(String.Format("Publish updates from map" & vbCrLf & "{0}?", s_DocumentPath), _
                     MsgBoxStyle.OkCancel Or MsgBoxStyle.Question) = MsgBoxResult.Ok)
             End If
             If b_Preauthorised Then
@@ -1353,11 +1353,11 @@ Module Ribbon
                 Dim b_SuspendState As Boolean = False
                 p_SuspendTopicEvents(b_SuspendState)
                 Dim i_SessionID As Integer = o_G.Options.SessionID
-                If Not o_G.SourceDocs.IsLoaded(sourced) Then
-                    o_G.SourceDocs.Subscribe(i_SessionID, sourced, clsDocLink.enumDocLinkAction.dla_Load, True)
+                If Not o_G.SourceDocs.IsLoaded(s_DocumentPath) Then
+                    o_G.SourceDocs.Subscribe(i_SessionID, s_DocumentPath, clsDocLink.enumDocLinkAction.dla_Load, True)
                 Else
-                    o_G.SourceDocs(sourced).IsReloadRequired = True
-                    o_G.SourceDocs.Subscribe(i_SessionID, sourced, clsDocLink.enumDocLinkAction.dla_Reload, True)
+                    o_G.SourceDocs(s_DocumentPath).IsReloadRequired = True
+                    o_G.SourceDocs.Subscribe(i_SessionID, s_DocumentPath, clsDocLink.enumDocLinkAction.dla_Reload, True)
                 End If
                 ' The session's subscription is dropped as soon as the load or reload has run.
                 o_G.SourceDocs.Unsubscribe(o_G.Options.SessionID)
@@ -1551,11 +1551,11 @@ Module Ribbon
     End Sub
     Friend Sub p_SystemInfo()
         ' The options dump, written as an HTML report titled System Info. Debug4 reuses it.
-        Dim r As New Text.StringBuilder
-        o_G.Options.Dump(r)
-        p_DumpToHTML(r, "System Info")
-        r.Clear()
-        r = Nothing
+        Dim sb_Dump As New Text.StringBuilder
+        o_G.Options.Dump(sb_Dump)
+        p_DumpToHTML(sb_Dump, "System Info")
+        sb_Dump.Clear()
+        sb_Dump = Nothing
     End Sub
 
     ''' <summary>
@@ -1624,11 +1624,11 @@ Module Ribbon
     End Sub
 
     Private Sub p_CmdDebug1_Click() Handles m_CmdDebug1.Click
-        Dim r As New Text.StringBuilder
-        o_G.SourceDocs.Dump(r, False)
-        p_DumpToHTML(r, "o_G.SourceDocs")
-        r.Clear()
-        r = Nothing
+        Dim sb_Dump As New Text.StringBuilder
+        o_G.SourceDocs.Dump(sb_Dump, False)
+        p_DumpToHTML(sb_Dump, "o_G.SourceDocs")
+        sb_Dump.Clear()
+        sb_Dump = Nothing
     End Sub
 
     Private Sub p_CmdDebug2_UpdateState(ByRef b_Enabled As Boolean, ByRef b_Checked As Boolean) Handles m_CmdDebug2.UpdateState
@@ -1637,11 +1637,11 @@ Module Ribbon
     End Sub
 
     Private Sub p_CmdDebug2_Click() Handles m_CmdDebug2.Click
-        Dim r As New Text.StringBuilder
-        o_G.Maps.Dump(r)
-        p_DumpToHTML(r, "o_G.Maps")
-        r.Clear()
-        r = Nothing
+        Dim sb_Dump As New Text.StringBuilder
+        o_G.Maps.Dump(sb_Dump)
+        p_DumpToHTML(sb_Dump, "o_G.Maps")
+        sb_Dump.Clear()
+        sb_Dump = Nothing
     End Sub
 
     Private Sub p_CmdDebug3_UpdateState(ByRef b_Enabled As Boolean, ByRef b_Checked As Boolean) Handles m_CmdDebug3.UpdateState
@@ -1651,11 +1651,11 @@ Module Ribbon
 
     Private Sub p_CmdDebug3_Click() Handles m_CmdDebug3.Click
         If o_G.HasRMPane Then
-            Dim r As New Text.StringBuilder
-            o_G.RMPane.Dump(r)
-            p_DumpToHTML(r, "treeview")
-            r.Clear()
-            r = Nothing
+            Dim sb_Dump As New Text.StringBuilder
+            o_G.RMPane.Dump(sb_Dump)
+            p_DumpToHTML(sb_Dump, "treeview")
+            sb_Dump.Clear()
+            sb_Dump = Nothing
         End If
     End Sub
 
@@ -1689,12 +1689,12 @@ Module Ribbon
     End Sub
 
     Private Sub p_CmdDebug6_Click() Handles m_CmdDebug6.Click
-        Dim r As New Text.StringBuilder
+        Dim sb_Dump As New Text.StringBuilder
         ' Passing True includes the document links in the dump.
-        o_G.SourceDocs.Dump(r, True)
-        p_DumpToHTML(r, "o_G.SourceDocs.DocLinks")
-        r.Clear()
-        r = Nothing
+        o_G.SourceDocs.Dump(sb_Dump, True)
+        p_DumpToHTML(sb_Dump, "o_G.SourceDocs.DocLinks")
+        sb_Dump.Clear()
+        sb_Dump = Nothing
     End Sub
 
     Private Sub p_CmdDebug7_UpdateState(ByRef b_Enabled As Boolean, ByRef b_Checked As Boolean) Handles m_CmdDebug7.UpdateState
@@ -1704,11 +1704,11 @@ Module Ribbon
     End Sub
 
     Private Sub p_CmdDebug7_Click() Handles m_CmdDebug7.Click
-        Dim r As New Text.StringBuilder
-        o_G.Diagnostic.Dump(r)
-        p_DumpToHTML(r, "o_G.Diagnostic")
-        r.Clear()
-        r = Nothing
+        Dim sb_Dump As New Text.StringBuilder
+        o_G.Diagnostic.Dump(sb_Dump)
+        p_DumpToHTML(sb_Dump, "o_G.Diagnostic")
+        sb_Dump.Clear()
+        sb_Dump = Nothing
         ' Messages are cleared after each dump, so the next dump shows only newer ones.
         o_G.Diagnostic.Reset(True)
     End Sub

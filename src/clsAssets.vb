@@ -2,7 +2,7 @@ Friend Class clsAssets
     'tied to a particular data source (map or business topic source document)
 
     Private i__SourceDocID As Integer
-    Private o__VCOAssets As New Dictionary(Of Integer, clsAsset) 'in-memory asset database, keyed on type & value 
+    Private o__Assets As New Dictionary(Of Integer, clsAsset) 'in-memory asset database, keyed on type & value 
 
 
     Friend Sub New(ByVal i_SourceDocID As Integer)
@@ -10,22 +10,22 @@ Friend Class clsAssets
     End Sub
 
     Friend Sub Destroy()
-        For Each o_Asset As KeyValuePair(Of Integer, clsAsset) In Me.o__VCOAssets
+        For Each o_Asset As KeyValuePair(Of Integer, clsAsset) In Me.o__Assets
             o_Asset.Value.Destroy()
         Next
-        Me.o__VCOAssets.Clear()
-        Me.o__VCOAssets = Nothing
+        Me.o__Assets.Clear()
+        Me.o__Assets = Nothing
     End Sub
 
     Friend Function HasAsset(ByVal i_AssetID As Integer) As Boolean
-        Return Me.o__VCOAssets.ContainsKey(i_AssetID)
+        Return Me.o__Assets.ContainsKey(i_AssetID)
     End Function
 
     Default Friend ReadOnly Property Item(ByVal i_AssetID As Integer) As clsAsset
         Get
             Item = Nothing
             If Me.HasAsset(i_AssetID) Then
-                Item = Me.o__VCOAssets.Item(i_AssetID)
+                Item = Me.o__Assets.Item(i_AssetID)
             End If
         End Get
     End Property
@@ -37,28 +37,28 @@ Friend Class clsAssets
     End Property
 
     Friend Function HasAssets() As Boolean
-        Return Me.o__VCOAssets.Count > 0
+        Return Me.o__Assets.Count > 0
     End Function
 
     Friend Function HasFormat(ByVal e_AssetFormat As clsAsset.enumFormat) As Boolean
         HasFormat = False
-        For Each o_VCOAsset As KeyValuePair(Of Integer, clsAsset) In Me.o__VCOAssets
-            If o_VCOAsset.Value.Format = e_AssetFormat Then
+        For Each o_Asset As KeyValuePair(Of Integer, clsAsset) In Me.o__Assets
+            If o_Asset.Value.Format = e_AssetFormat Then
                 HasFormat = True
                 Exit For
             End If
-        Next 'For Each o_VCOAsset As KeyValuePair(Of Integer, clsAsset) In Me.o__VCOAssets
+        Next 'For Each o_Asset As KeyValuePair(Of Integer, clsAsset) In Me.o__Assets
     End Function
 
     'asset collection properties
     Friend ReadOnly Property Assets() As Dictionary(Of Integer, clsAsset).ValueCollection
         Get
-            Return Me.o__VCOAssets.Values
+            Return Me.o__Assets.Values
         End Get
     End Property
     Friend ReadOnly Property Count() As Integer
         Get
-            Count = Me.o__VCOAssets.Count
+            Count = Me.o__Assets.Count
         End Get
     End Property
 
@@ -88,7 +88,7 @@ Friend Class clsAssets
         Dim i_AssetID As Integer = Me.GetAssetID(e_Type, e_Format, s_Value)
         Dim o_Asset As clsAsset = Me.Item(i_AssetID)
         If o_Asset Is Nothing Then 'we may encounter asset duplicates from multiple maps, or even how Documents
-            Me.o__VCOAssets.Add(i_AssetID, New clsAsset(i_AssetID, e_Type, b_Inheritable, e_Format, s_Value))
+            Me.o__Assets.Add(i_AssetID, New clsAsset(i_AssetID, e_Type, b_Inheritable, e_Format, s_Value))
             o_Asset = Me.Item(i_AssetID)
         End If
 
@@ -148,8 +148,8 @@ Friend Class clsAssets
     Friend Function Dump() As String
         Dim sb_Dump As New System.Text.StringBuilder
         sb_Dump.AppendLine(String.Format("clsVCOAssets({0} items)", Me.Assets.Count))
-        For Each vco_Asset As clsAsset In Me.Assets
-            vco_Asset.Dump(sb_Dump)
+        For Each o_Asset As clsAsset In Me.Assets
+            o_Asset.Dump(sb_Dump)
         Next
         Return sb_Dump.ToString
     End Function

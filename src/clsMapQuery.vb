@@ -213,7 +213,7 @@ Friend Class clsMapQuery
     Private Sub p_QueryTopicCallback(ByVal m_QueryDocument As Document)
 
         'run the resultsets and populate the map
-        Dim s_QueryDocument As String = String.Empty
+        Dim s_QueryError As String = String.Empty
         For Each m_Topic As Topic In Me.m__ScheduleTopics
             Try
                 ConnectFunctions.o_G.SetProgressStatus(frmProgressBar.enumProgressStatus.prg_Preparing, "", "")
@@ -239,9 +239,9 @@ Friend Class clsMapQuery
                         Dim s_QueryString As String
                         s_QueryString = ConnectFunctions.o_G.Database.f_AssembleQuery(clsDatabase.enumQueryClass.qcs_Full, s_SelectClause, s_WhereClause, s_OrderbyClause, s_AdvancedSQL)
                         ConnectFunctions.o_G.SetProgressStatus(frmProgressBar.enumProgressStatus.prg_Querying, "", "")
-                        Me.o__QueryVCOTree = ConnectFunctions.o_G.Database.QueryToTree(s_SelectClause, s_WhereClause, s_OrderbyClause, s_QueryString, Me.o__RootDoc.Assets, s_QueryDocument)
+                        Me.o__QueryVCOTree = ConnectFunctions.o_G.Database.QueryToTree(s_SelectClause, s_WhereClause, s_OrderbyClause, s_QueryString, Me.o__RootDoc.Assets, s_QueryError)
                         If Me.o__QueryVCOTree Is Nothing Then
-                            Me.ErrorLog.Add(String.Format("Query:{0}""{1}""{0}{0}Failed with the message:{0}""{2}""", vbCrLf, s_QueryString, s_QueryDocument))
+                            Me.ErrorLog.Add(String.Format("Query:{0}""{1}""{0}{0}Failed with the message:{0}""{2}""", vbCrLf, s_QueryString, s_QueryError))
                         Else
                             Me.o__QueryVCOTree.TitleText = s_Title 'presentation options
                             Me.o__QueryVCOTree.TitleColour = i_TitleColour 'presentation options

@@ -279,9 +279,9 @@ Friend Class clsMapReader
 	''' innermost open topic or relationship.
 	''' </summary>
 	Private Function f_LoadMap(ByVal e_Action As clsDocLink.enumDocLinkAction, ByVal b_PublishOnly As Boolean) As Boolean
-		Dim l_ConnectedGuids As New List(Of String)
+		Dim l_HidCats As New List(Of String)
 		Dim e_XMLDataContext, e_Context, e_Area As enumXMLDataContext
-		Dim s_HexGuid, s_HidCat, s_AttrValue As String
+		Dim s_Base64Guid, s_HidCat, s_AttrValue As String
 		Dim l_VCOGuid As Guid
 		Dim i_PercentComplete, i_PriorityRaw As Integer
 		Dim i_ConnectionIndex As Integer
@@ -362,15 +362,15 @@ Friend Class clsMapReader
 
 								If e_Context <> enumXMLDataContext.xdc_None Then
 									If o__XmlReader.HasAttributes Then
-										s_HexGuid = o__XmlReader.GetAttribute(T_XmlAN_Guid)
-										If s_HexGuid IsNot Nothing Then
+										s_Base64Guid = o__XmlReader.GetAttribute(T_XmlAN_Guid)
+										If s_Base64Guid IsNot Nothing Then
 											Try
 												' The OId attribute is base64 for exactly 16 bytes.
 												' Any other length makes the Guid constructor throw.
 												' In that case the error is logged and neither stack
 												' is pushed, so this topic is not recorded and its
 												' own end tag pops nothing.
-												l_VCOGuid = New Guid(Convert.FromBase64String(s_HexGuid))
+												l_VCOGuid = New Guid(Convert.FromBase64String(s_Base64Guid))
 
 												o_NewWrapper = New clsVCOWrapper(New clsVCO(o__SourceDoc, Nothing), clsVCOWrapper.enumVCOWrapperType.cwt_Topic)
 												o_NewWrapper.VCO.VCOGuid = l_VCOGuid
@@ -477,16 +477,16 @@ Friend Class clsMapReader
 												If ConnectFunctions.o_G.Options.RM2Compat Then
 													s_AttrValue = o__XmlReader.GetAttribute("HidCats", "http://schemas.peldelix.com/resultmanager")
 													If s_AttrValue IsNot Nothing Then
-														If Commons.f_ParseRM2HidCats(l_ConnectedGuids, s_AttrValue, "@") Then
-															For Each s_HidCat In l_ConnectedGuids
+														If Commons.f_ParseRM2HidCats(l_HidCats, s_AttrValue, "@") Then
+															For Each s_HidCat In l_HidCats
 																e_TLInheritBlocked = CType(IIf(B_InheritContexts, clsAsset.enumRole.asr_Inherit, clsAsset.enumRole.asr_NoInherit), clsAsset.enumRole)
 																Utilities.p_GetInheritBlocked(s_HidCat, e_TLInheritBlocked)
 																CType(col_VCOWrapperStack.Peek, clsVCOWrapper).VCO.VCOAssets.Add(e_TLInheritBlocked, True, clsAsset.enumType.ast_Tag, clsAsset.enumFormat.asf_MindManagerTextLabel, True, s_HidCat, My.Resources.T_AssetNameContexts, s_HidCat, "", "")
 															Next 's_HidCat
 														End If 'f_parse@categories
 
-														If Commons.f_ParseRM2HidCats(l_ConnectedGuids, s_AttrValue, "^") Then
-															For Each s_HidCat In l_ConnectedGuids
+														If Commons.f_ParseRM2HidCats(l_HidCats, s_AttrValue, "^") Then
+															For Each s_HidCat In l_HidCats
 																e_TLInheritBlocked = CType(IIf(B_InheritAreas, clsAsset.enumRole.asr_InheritAdd, clsAsset.enumRole.asr_NoInherit), clsAsset.enumRole)
 																Utilities.p_GetInheritBlocked(s_HidCat, e_TLInheritBlocked)
 																CType(col_VCOWrapperStack.Peek, clsVCOWrapper).VCO.VCOAssets.Add(e_TLInheritBlocked, True, clsAsset.enumType.ast_Tag, clsAsset.enumFormat.asf_MindManagerTextLabel, True, s_HidCat, My.Resources.T_AssetNameAreas, s_HidCat, "", "")
@@ -718,10 +718,10 @@ Friend Class clsMapReader
 
 								If e_XMLDataContext = enumXMLDataContext.xdc_Relationships Then
 									If o__XmlReader.HasAttributes Then
-										s_HexGuid = o__XmlReader.GetAttribute(T_XmlAN_Guid)
-										If s_HexGuid IsNot Nothing Then
+										s_Base64Guid = o__XmlReader.GetAttribute(T_XmlAN_Guid)
+										If s_Base64Guid IsNot Nothing Then
 											Try
-												l_VCOGuid = New Guid(Convert.FromBase64String(s_HexGuid))
+												l_VCOGuid = New Guid(Convert.FromBase64String(s_Base64Guid))
 												o_NewWrapper = New clsVCOWrapper(Nothing, clsVCOWrapper.enumVCOWrapperType.cwt_Relationship)
 												l_VCOWrappers.Add(l_VCOGuid, o_NewWrapper)
 
@@ -1205,7 +1205,7 @@ Friend Class clsMapReader
 		Dim s_Contact As String
 		Dim i_Contact As Integer = 0
 		Dim e_Role As clsAsset.enumRole
-		Dim i_TrimCount As Integer = 0
+		Dim i_UnmarkedCount As Integer = 0
 
 		For i_Contact = UBound(a_Contacts) To 0 Step -1
 			s_Contact = a_Contacts(i_Contact).Trim
@@ -1221,12 +1221,12 @@ Friend Class clsMapReader
 					e_Role = clsAsset.enumRole.asr_ActivityPartner
 				Else
 					'preserve order
-					If i_TrimCount = 0 Then
+					If i_UnmarkedCount = 0 Then
 						e_Role = clsAsset.enumRole.asr_ActivityOwner
-						i_TrimCount = 1
-					ElseIf i_TrimCount = 1 Then
+						i_UnmarkedCount = 1
+					ElseIf i_UnmarkedCount = 1 Then
 						e_Role = clsAsset.enumRole.asr_ActivityManager
-						i_TrimCount = 2
+						i_UnmarkedCount = 2
 					Else
 						e_Role = clsAsset.enumRole.asr_ActivityPartner
 					End If

@@ -283,7 +283,7 @@ Friend Class clsPerUserInit
         End Try
         Return b_OK
     End Function
-    Private Function f_CopyDirectory(ByVal s_SourceDir As String, ByVal s_DestDir As String, ByVal b_CopySubDirs As Boolean, ByVal s_Type As String, ByVal b_ForcedUpdate As Boolean) As Boolean
+    Private Function f_CopyDirectory(ByVal s_SourceDir As String, ByVal s_DestDir As String, ByVal b_CopySubDirs As Boolean, ByVal s_FileMask As String, ByVal b_ForcedUpdate As Boolean) As Boolean
         '   copy all files with the specified type from SourceDir to DestDir
         '   create DestDir as required
         '   overwrite existing files with newer files
@@ -295,7 +295,7 @@ Friend Class clsPerUserInit
         Dim od_Recipient As IO.DirectoryInfo = Nothing
         Dim s_Recipient As String = ""
 
-        p_Log(f_Format("Copying %1% files in directory [%2%] to [%3%]", s_Type, s_SourceDir, s_DestDir))
+        p_Log(f_Format("Copying %1% files in directory [%2%] to [%3%]", s_FileMask, s_SourceDir, s_DestDir))
         Try
             od_Source = New IO.DirectoryInfo(s_SourceDir)
             od_Recipient = New IO.DirectoryInfo(s_DestDir)
@@ -315,7 +315,7 @@ Friend Class clsPerUserInit
         '   copy files
         If b_OK Then
             ' This lists files in this folder only. Subfolders are handled by the recursion below.
-            Dim a_Files() As IO.FileInfo = od_Source.GetFiles(s_Type)
+            Dim a_Files() As IO.FileInfo = od_Source.GetFiles(s_FileMask)
             Dim o_SourceFile As IO.FileInfo = Nothing
             Dim b_UpdateRecipient As Boolean
             Dim o_RecipientFile As IO.FileInfo = Nothing
@@ -429,7 +429,7 @@ Friend Class clsPerUserInit
                 '   NB - this applicaiton's source subdir never has subfolders at this level
                 '        application initialisation may copy from subfolders that are several levels down
                 s_Recipient = IO.Path.Combine(od_Recipient.FullName, od_Dir.Name)
-                b_OK = f_CopyDirectory(od_Dir.FullName, s_Recipient, b_CopySubDirs, s_Type, b_ForcedUpdate)
+                b_OK = f_CopyDirectory(od_Dir.FullName, s_Recipient, b_CopySubDirs, s_FileMask, b_ForcedUpdate)
                 If Not b_OK Then Exit For
             Next
             od_Dir = Nothing

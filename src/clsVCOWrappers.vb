@@ -30,12 +30,12 @@ Friend Class clsVCOWrappers
     ''' Looks up without creating the dictionary. Returns Nothing for an unknown Guid or before
     ''' anything has been added.
     ''' </summary>
-    Default Friend ReadOnly Property Item(ByVal s_Guid As Guid) As clsVCOWrapper
+    Default Friend ReadOnly Property Item(ByVal g_Guid As Guid) As clsVCOWrapper
         Get
             Dim o_Wrapper As clsVCOWrapper = Nothing
             If Not o__Wrappers Is Nothing Then
-                If o__Wrappers.ContainsKey(s_Guid) Then
-                    o_Wrapper = o__Wrappers.Item(s_Guid)
+                If o__Wrappers.ContainsKey(g_Guid) Then
+                    o_Wrapper = o__Wrappers.Item(g_Guid)
                 End If
             End If
             Return (o_Wrapper)
@@ -45,14 +45,14 @@ Friend Class clsVCOWrappers
     ''' On a duplicate Guid the wrapper already stored is returned and the one passed in is dropped.
     ''' Callers should use the returned wrapper.
     ''' </summary>
-    Friend Function Add(ByVal s_Guid As Guid, _
+    Friend Function Add(ByVal g_Guid As Guid, _
                         ByVal o_Wrapper As clsVCOWrapper) As clsVCOWrapper
 
         ' Adds a new clsWrapper object to the collection.
-        Dim o_Wrp As clsVCOWrapper = Me.Item(s_Guid)
+        Dim o_Wrp As clsVCOWrapper = Me.Item(g_Guid)
         If o_Wrp Is Nothing Then
-            Me.Wrappers.Add(s_Guid, o_Wrapper)
-            o_Wrp = Me.Wrappers.Item(s_Guid)
+            Me.Wrappers.Add(g_Guid, o_Wrapper)
+            o_Wrp = Me.Wrappers.Item(g_Guid)
         End If
         Return (o_Wrp)
     End Function

@@ -975,7 +975,7 @@ Partial Friend Class frmRMPane
     ''' topic whose start date is not read-only.
     ''' </summary>
     Private Sub p_WriteStartDate(ByVal sender As Object, ByVal e As System.EventArgs) Handles dtpStartDate.ValueChanged
-        Dim b_IsValid As Boolean = False
+        Dim b_InvalidFound As Boolean = False
         Dim d_DueDate As Date = #12/30/1899#
         Dim d_StartDate As Date
 
@@ -1011,8 +1011,8 @@ Partial Friend Class frmRMPane
                                             .DueDate = d_DueDate
                                         End If
                                     End If
-                                    If Not b_IsValid And Not f_ValidateDates(m_Topic, True) Then
-                                        b_IsValid = True
+                                    If Not b_InvalidFound And Not f_ValidateDates(m_Topic, True) Then
+                                        b_InvalidFound = True
                                     End If
                                 End If
                             End With
@@ -1161,7 +1161,7 @@ Partial Friend Class frmRMPane
     ''' because it needs that date to work from.
     ''' </summary>
     Private Sub p_WriteDueDate(ByVal sender As Object, ByVal e As System.EventArgs) Handles dtpDueDate.ValueChanged
-        Dim b_IsValid As Boolean = False
+        Dim b_InvalidFound As Boolean = False
         Dim d_DueDate As Date
 
         If f_IsNotLocked(enumControlLocks.clc_dtpDueDate) Then
@@ -1183,8 +1183,8 @@ Partial Friend Class frmRMPane
                             With m_Topic.Task
                                 If Not .DueDateReadOnly Then
                                     .DueDate = d_DueDate
-                                    If Not b_IsValid And Not f_ValidateDates(m_Topic, True) Then
-                                        b_IsValid = True
+                                    If Not b_InvalidFound And Not f_ValidateDates(m_Topic, True) Then
+                                        b_InvalidFound = True
                                     End If
                                 End If
                             End With
@@ -1352,7 +1352,7 @@ Partial Friend Class frmRMPane
         Dim I_Period, I_ItemIndex As Integer
         Dim e_Interval As Utilities.enumRecurringTaskInterval
 
-        Dim b_IsConsistent As Boolean = True
+        Dim b_NothingRead As Boolean = True
         Dim b_TaskFound As Boolean = False
 
         Dim I_CommonPeriod As Integer = 0
@@ -1365,13 +1365,13 @@ Partial Friend Class frmRMPane
                     b_TaskFound = True
                     Try
                         Utilities.f_ReadRecurringTaskInfo(m_Topic, I_Period, e_Interval)
-                        ' b_IsConsistent is True only until the first topic is read successfully.
+                        ' b_NothingRead is True only until the first topic is read successfully.
                         ' After that it is False, and that False is what allows the interval to be
                         ' looked up below.
-                        If b_IsConsistent Then
+                        If b_NothingRead Then
                             I_CommonPeriod = I_Period
                             E_CommonInterval = e_Interval
-                            b_IsConsistent = False
+                            b_NothingRead = False
                         Else
                             ' The first mismatch sets the period to 0 and the interval to none,
                             ' and stops the scan.
@@ -1387,7 +1387,7 @@ Partial Friend Class frmRMPane
             End If
 
             With cboRTInterval
-                If Not b_IsConsistent And Not E_CommonInterval = Utilities.enumRecurringTaskInterval.rti_None Then
+                If Not b_NothingRead And Not E_CommonInterval = Utilities.enumRecurringTaskInterval.rti_None Then
                     Dim s_Units As String = CType(E_CommonInterval, Integer).ToString
                     For I_ItemIndex = 0 To .Items.Count - 1
                         If CType(.Items(I_ItemIndex), clsTaskCBOItem).ValueText = s_Units Then
@@ -1706,18 +1706,18 @@ Partial Friend Class frmRMPane
     ''' </summary>
     Private Sub btnAddResource_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnAddResource.Click
         Dim s_Resource As String = cboResources.Text.Trim
-        Dim txtResourcesString As String
+        Dim s_ResourcesString As String
 
         If s_Resource.Length > 0 Then
-            txtResourcesString = txtResources.Text.Trim
-            If txtResourcesString.Length > 0 Then
-                If Not txtResourcesString.EndsWith(",") Then
-                    txtResourcesString += ","
+            s_ResourcesString = txtResources.Text.Trim
+            If s_ResourcesString.Length > 0 Then
+                If Not s_ResourcesString.EndsWith(",") Then
+                    s_ResourcesString += ","
                 End If
-                txtResourcesString += " "
+                s_ResourcesString += " "
             End If
-            txtResourcesString += s_Resource
-            txtResources.Text = txtResourcesString
+            s_ResourcesString += s_Resource
+            txtResources.Text = s_ResourcesString
 
             cboResources.SelectedIndex = -1
             cboResources.Text = String.Empty
@@ -1737,14 +1737,14 @@ Partial Friend Class frmRMPane
     ''' </summary>
     Private Sub btnRemoveResource_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnRemoveResource.Click
         Dim s_Resource As String = cboResources.Text.Trim
-        Dim txtResourcesString As String
+        Dim s_ResourcesString As String
         Dim s_Resources() As String
         Dim I_Index As Integer
 
 
         If s_Resource.Length > 0 Then
-            txtResourcesString = txtResources.Text.Trim
-            If txtResourcesString.Length > 0 Then
+            s_ResourcesString = txtResources.Text.Trim
+            If s_ResourcesString.Length > 0 Then
                 s_Resources = txtResources.Text.Trim.Split(New Char() {","c})
                 For I_Index = 0 To s_Resources.Length - 1
                     s_Resources(I_Index) = s_Resources(I_Index).Trim
@@ -1752,16 +1752,16 @@ Partial Friend Class frmRMPane
                         s_Resources(I_Index) = String.Empty
                     End If
                 Next
-                txtResourcesString = String.Empty
+                s_ResourcesString = String.Empty
                 For I_Index = 0 To s_Resources.Length - 1
                     If s_Resources(I_Index).Length > 0 Then
-                        If txtResourcesString.Length > 0 Then
-                            txtResourcesString += ", "
+                        If s_ResourcesString.Length > 0 Then
+                            s_ResourcesString += ", "
                         End If
-                        txtResourcesString += s_Resources(I_Index)
+                        s_ResourcesString += s_Resources(I_Index)
                     End If
                 Next
-                txtResources.Text = txtResourcesString
+                txtResources.Text = s_ResourcesString
 
                 cboResources.SelectedIndex = -1
                 btnRemoveResource.Enabled = False
