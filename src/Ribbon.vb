@@ -200,9 +200,9 @@ Module Ribbon
     ' Dynamically decorate the tab
     Friend Sub p_InitialiseRibbon()
         Dim m_Button As Control = Nothing
-        Dim i_RingIndex As Integer = Nothing
+        Dim i_TabIndex As Integer = Nothing
 
-        m_RibbonTab = f_GetRibbonTab(T_URIBase, My.Resources.T_TabCaption, i_RingIndex)
+        m_RibbonTab = f_GetRibbonTab(T_URIBase, My.Resources.T_TabCaption, i_TabIndex)
         If m_RibbonTab IsNot Nothing Then
             ' Activity Group
             m_GrpActivity = f_GetRibbonGroup(m_RibbonTab, My.Resources.T_GrpActivityCaption, My.Resources.T_GrpActivityImage, T_GroupActivityURI)
@@ -760,16 +760,16 @@ Module Ribbon
     ''' use.
     ''' </summary>
     Friend Function f_BitmapFromFile(ByVal s_File As String) As Drawing.Bitmap
-        Dim b_Bitmap As Drawing.Bitmap
+        Dim o_Bitmap As Drawing.Bitmap
         Dim s_Path As String = ""
         Try
             s_Path = f_GetImagePath(s_File)
-            b_Bitmap = New Drawing.Bitmap(s_Path)
+            o_Bitmap = New Drawing.Bitmap(s_Path)
         Catch ex As Exception
             p_HandleError("While creating bitmap from image", f_Format("File=%1%, Path=%2%", s_File, s_Path), ex)
-            b_Bitmap = Nothing
+            o_Bitmap = Nothing
         End Try
-        Return b_Bitmap
+        Return o_Bitmap
 
     End Function
 

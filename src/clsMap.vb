@@ -340,24 +340,24 @@ Friend Class clsMap
             Next m_Mmg
             m_Mmg = Nothing
             Dim s_Name As String = "ResultManager"
-            Dim s_Asterix As String = My.Resources.T_AppNameShort
+            Dim s_GroupName As String = My.Resources.T_AppNameShort
             ' The first group by index with either the old name or the short app name is used. A
             ' group with the old name is renamed, so later lookups find it by the short name
             ' alone. With neither, a new icon group is created.
             i_Count = m__Document.MapMarkerGroups.Count
             For i_Mm = 1 To i_Count
                 s_Named = m__Document.MapMarkerGroups.Item(i_Mm).Name
-                If (s_Named = s_Name) Or (s_Named = s_Asterix) Then
+                If (s_Named = s_Name) Or (s_Named = s_GroupName) Then
                     m_Mmg = m__Document.MapMarkerGroups(i_Mm)
                     Exit For
                 End If
             Next i_Mm
 
             If m_Mmg Is Nothing Then
-                m_Mmg = m__Document.MapMarkerGroups.AddIconMarkerGroup(s_Asterix)
+                m_Mmg = m__Document.MapMarkerGroups.AddIconMarkerGroup(s_GroupName)
             Else
                 If s_Named = s_Name Then
-                    m_Mmg.Name = s_Asterix
+                    m_Mmg.Name = s_GroupName
                 End If
 
             End If
@@ -509,12 +509,12 @@ Friend Class clsMap
             ' The project type group name is the short app name, a space, then the type caption.
             ' Groups with that name or the old "ResultManagerProjects" name are left alone by the
             ' deletions below.
-            s_Asterix = String.Format("{0} {1}", My.Resources.T_AppNameShort, My.Resources.T_Q_vco_Type)
+            s_GroupName = String.Format("{0} {1}", My.Resources.T_AppNameShort, My.Resources.T_Q_vco_Type)
             i_Deleted = 0
             For Each m_Mmg In m__Document.MapMarkerGroups
-                'Skip asterix; we'll use that one.
+                'Skip our own group; we'll use that one.
                 s_Named = m_Mmg.Name
-                If (s_Named <> s_Name) And (s_Named <> s_Asterix) Then
+                If (s_Named <> s_Name) And (s_Named <> s_GroupName) Then
 
                     If m_Mmg.Type = MmMapMarkerGroupType.mmMapMarkerGroupTypeSingleIcon Or m_Mmg.Type = MmMapMarkerGroupType.mmMapMarkerGroupTypeIcon Then
                         i_Count = m_Mmg.Count
@@ -541,9 +541,9 @@ Friend Class clsMap
 
             i_Deleted = 0
             For Each m_Mmg In m__Document.MapMarkerGroups
-                'Skip asterix; we'll use that one.
+                'Skip our own group; we'll use that one.
                 s_Named = m_Mmg.Name
-                If (s_Named <> s_Name) And (s_Named <> s_Asterix) Then
+                If (s_Named <> s_Name) And (s_Named <> s_GroupName) Then
                     If m_Mmg.Type = MmMapMarkerGroupType.mmMapMarkerGroupTypeSingleIcon Or m_Mmg.Type = MmMapMarkerGroupType.mmMapMarkerGroupTypeIcon Then
                         i_Count = m_Mmg.Count
                         For i_Mm = 1 To i_Count
@@ -573,19 +573,19 @@ Friend Class clsMap
             i_Count = m__Document.MapMarkerGroups.Count
             For i_Mm = 1 To i_Count
                 s_Named = m__Document.MapMarkerGroups.Item(i_Mm).Name
-                ' s_Name and s_Asterix now hold the project type names, so this finds, renames or
+                ' s_Name and s_GroupName now hold the project type names, so this finds, renames or
                 ' creates the project type group, not the main group.
-                If (s_Named = s_Name) Or (s_Named = s_Asterix) Then
+                If (s_Named = s_Name) Or (s_Named = s_GroupName) Then
                     m_Mmg = m__Document.MapMarkerGroups(i_Mm)
                     Exit For
                 End If
             Next i_Mm
 
             If m_Mmg Is Nothing Then
-                m_Mmg = m__Document.MapMarkerGroups.AddIconMarkerGroup(s_Asterix)
+                m_Mmg = m__Document.MapMarkerGroups.AddIconMarkerGroup(s_GroupName)
             Else
                 If s_Named = s_Name Then
-                    m_Mmg.Name = s_Asterix
+                    m_Mmg.Name = s_GroupName
                 End If
 
             End If

@@ -77,8 +77,8 @@ Partial Friend Class frmRMPane
 
     Friend Sub Initialise()
 
-        p_Initialise1()
-        p_Initialise2()
+        p_InitialiseControls()
+        p_InitialiseStartDateLabel()
 
     End Sub
 
@@ -86,7 +86,7 @@ Partial Friend Class frmRMPane
     ''' The combos are owner-drawn with variable item height so that the p_*_DrawItem handlers can
     ''' draw an icon beside each item's DisplayText.
     ''' </summary>
-    Private Sub p_Initialise1()
+    Private Sub p_InitialiseControls()
 
         btnFinish.Text = Ribbon.f_CropShortcut(My.Resources.T_BtnActivityFinishCaption)
         btnCancel.Text = Ribbon.f_CropShortcut(My.Resources.T_BtnActivityCancelCaption)
@@ -163,7 +163,7 @@ Partial Friend Class frmRMPane
     ''' <summary>
     ''' This is kept separate so that an options change can update just the start date label.
     ''' </summary>
-    Private Sub p_Initialise2()
+    Private Sub p_InitialiseStartDateLabel()
 
         If ConnectFunctions.o_G.Options.PrivateStartDates Then
             lblStartDate.Text = "Private start:"
@@ -246,7 +246,7 @@ Partial Friend Class frmRMPane
             ' are.
             Case clsMap.enumMapNotification.edn_OptionsUpdated
 
-                p_Initialise2()
+                p_InitialiseStartDateLabel()
 
         End Select
 
