@@ -459,8 +459,7 @@ Module BusinessTopics
     ''' text counts as empty. All four strings must be set, since Trim is called on each.
     ''' </summary>
     Friend Function f_HasQueryData(ByVal v_QueryData As structQueryData) As Boolean
-        Dim result As Boolean = ((v_QueryData.s_SelectClause.Trim.Length > 0) Or (v_QueryData.s_WhereClause.Trim.Length > 0) Or (v_QueryData.s_OrderByClause.Trim.Length > 0) Or (v_QueryData.s_AdvSQL.Trim.Length > 0))
-        Return result
+        Return ((v_QueryData.s_SelectClause.Trim.Length > 0) Or (v_QueryData.s_WhereClause.Trim.Length > 0) Or (v_QueryData.s_OrderByClause.Trim.Length > 0) Or (v_QueryData.s_AdvSQL.Trim.Length > 0))
     End Function
     ''' <summary>
     ''' Parses text in the layout written by f_QueryToString. A marker line selects the current

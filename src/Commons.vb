@@ -608,7 +608,6 @@ Module Commons
    ''' </summary>
    Friend Sub p_OpenCHM(ByVal s_Path As String, ByVal s_File As String, Optional ByVal s_PageID As String = "")
 
-      Dim s_OneArg As String
       Dim s_Arguments As String = ""
 
       ' assemble argument(s) string short style
@@ -627,12 +626,10 @@ Module Commons
       End With
 
       If s_PageID.Length > 0 Then ' add pageid
-         s_OneArg = f_Format(T_FormatArgMapID, s_PageID)
-         s_Arguments &= s_OneArg
+         s_Arguments &= f_Format(T_FormatArgMapID, s_PageID)
       End If
       ' The leading space in each format is removed by the Trim below when there is no map id.
-      s_OneArg = f_Format(T_FormatArgFileName, (s_Path & s_File))
-      s_Arguments &= s_OneArg
+      s_Arguments &= f_Format(T_FormatArgFileName, (s_Path & s_File))
       ' set the arguments
       o_Process.StartInfo.Arguments = s_Arguments.Trim
 

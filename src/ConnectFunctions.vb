@@ -187,7 +187,6 @@ Module ConnectFunctions
 
         Dim s_Separator As String = T_CmdLine_ListSeparator
         Dim o_D As clsAssetDictionary
-        Dim i_Value As Integer
 
         ' This is the default result. Each matched Case overwrites it, so an unmatched code
         ' returns "!Unknown command 1234".
@@ -220,14 +219,11 @@ Module ConnectFunctions
 
                 Select Case CType(i_CommandArg, enumAPICommandArg)
                     Case enumAPICommandArg.aca_Major
-                        i_Value = f_GetAppVersionMajor()
-                        f_CommandLine = i_Value.ToString
+                        f_CommandLine = f_GetAppVersionMajor().ToString
                     Case enumAPICommandArg.aca_Minor
-                        i_Value = f_GetAppVersionMinor()
-                        f_CommandLine = i_Value.ToString
+                        f_CommandLine = f_GetAppVersionMinor().ToString
                     Case enumAPICommandArg.aca_Build
-                        i_Value = f_GetAppVersionBuild()
-                        f_CommandLine = i_Value.ToString
+                        f_CommandLine = f_GetAppVersionBuild().ToString
                 End Select
 
             Case enumAPICommandCode.acc_ReadLicenseStatus

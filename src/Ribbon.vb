@@ -676,14 +676,12 @@ Module Ribbon
         ' Each %cr% becomes a space, then only the text after the first %lf% is kept. Example:
         ' "Mark done%lf%Finish activity" gives "Finish activity". A tip without %lf% comes back
         ' whole, and later %lf% markers remain in the result.
-        Dim N_LinebreakDelimiter As String = "%cr%"
         Dim n_Detail As Integer
         ' Replace linebreaks with spaces
-        s_Tip = s_Tip.Replace(N_LinebreakDelimiter, " ")
-        Dim N_UndoDelimiter = "%lf%"
+        s_Tip = s_Tip.Replace(T_CR, " ")
         ' Detail follows linefeed delimiter
-        If s_Tip.Contains(N_UndoDelimiter) Then
-            n_Detail = s_Tip.IndexOf(N_UndoDelimiter) + N_UndoDelimiter.Length
+        If s_Tip.Contains(T_LF) Then
+            n_Detail = s_Tip.IndexOf(T_LF) + T_LF.Length
             s_Tip = s_Tip.Substring(n_Detail)
         End If
         Return s_Tip
@@ -697,7 +695,7 @@ Module Ribbon
     Friend Function f_CropShortcut(ByVal s_Caption As String) As String
         Dim n_Pos As Integer
         Dim s_Delimiters() As String = {vbLf, _
-            "%lf%"}
+            T_LF}
         For Each s_Delimiter In s_Delimiters
             n_Pos = s_Caption.IndexOf(s_Delimiter)
             If n_Pos > 0 Then
@@ -714,14 +712,14 @@ Module Ribbon
     ''' 32_edit.png pairs with 16_edit.png.
     ''' </summary>
     Friend Sub p_SetCmdImage(ByRef m_Command As Command, ByVal s_Image As String)
-        If Not s_Image.StartsWith("32_") Then
+        If Not s_Image.StartsWith(T_LargeImage) Then
             m_Command.ImagePath = IO.Path.Combine(f_ImageBase, s_Image)
         Else
             If s_Image.Length > 0 Then
                 m_Command.LargeImagePath = _
                     f_GetImagePath(s_Image)
                 m_Command.ImagePath = _
-                    f_GetImagePath(s_Image.Replace("32_", "16_"))
+                    f_GetImagePath(s_Image.Replace(T_LargeImage, T_SmallImage))
             End If
         End If
     End Sub

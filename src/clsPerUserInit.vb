@@ -154,8 +154,7 @@ Friend Class clsPerUserInit
     ''' </summary>
     Private Function f_FileMaskByResource(ByVal e_MmDirectory As MmDirectory) As String
         '   return the file mask for resouces in the specified library subfolder
-        Dim s_Result As String = T_FileMaskAll
-        Return s_Result
+        Return T_FileMaskAll
     End Function
     ''' <summary>
     ''' The source subfolder is named after the last segment of the library folder path. For

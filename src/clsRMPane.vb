@@ -178,8 +178,7 @@ Friend Class clsRMPane
     End Function
     Private Function f_SetRMPaneHWnd(ByVal i_HWnd As Integer) As Boolean
 
-        Dim bReturn As Boolean = TaskPane.f_SetTaskPaneHWnd(m__RMPane, i_HWnd)
-        Return bReturn
+        Return TaskPane.f_SetTaskPaneHWnd(m__RMPane, i_HWnd)
 
     End Function
     Private Function f_GetRMPaneHWnd() As Integer

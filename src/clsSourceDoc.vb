@@ -241,9 +241,9 @@ Friend Class clsSourceDoc
   Friend ReadOnly Property CacheExtension() As String
     Get
       If ScanJournals Or o_G.Options.ScanJournals Then
-        Return ".jcache.sql"
+        Return T_JCacheFileExtension
       Else
-        Return ".cache.sql"
+        Return T_ACacheFileExtension
       End If
     End Get
   End Property

@@ -1669,7 +1669,7 @@ Friend Class clsVCO
                         s_Attribute = o_XMLTextReader.GetAttribute("sd_path")
                         If s_Attribute IsNot Nothing Then Me.SourceDocPath = s_Attribute
                         s_Attribute = o_XMLTextReader.GetAttribute("sd_type")
-                        If s_Attribute IsNot Nothing Then Me.SourceDocType = CInt(System.Xml.XmlConvert.ToInt32(s_Attribute))
+                        If s_Attribute IsNot Nothing Then Me.SourceDocType = System.Xml.XmlConvert.ToInt32(s_Attribute)
                         s_Attribute = o_XMLTextReader.GetAttribute("vco_summary")
                         If s_Attribute IsNot Nothing Then Me.Summary = s_Attribute
 

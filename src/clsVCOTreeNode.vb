@@ -326,14 +326,13 @@ Friend Class clsVCOTreeNode
                 End If
 
                 ' Report results overall
-                Dim sXDescription As String = String.Format(My.Resources.T_ColRootXDescription, _
+                .Description = String.Format(My.Resources.T_ColRootXDescription, _
                                                             vbNewLine, _
                                                             i_Sessions.ToString, _
                                                             i_AssetsSQLCounter.ToString, _
                                                             o_VCONodeTree.LeafCount.ToString, _
                                                             sb_SessionList.ToString, _
                                                             Now.ToString)
-                .Description = sXDescription
                 .XDescription = String.Empty
                 sb_SessionList = Nothing
             Else

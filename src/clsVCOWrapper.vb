@@ -407,13 +407,13 @@ DoFunctionals:
                     ' predecessor is ignored. A predecessor with no committed flag at all still
                     ' holds the task back.
                     If o_Predecessor.IsIncompleteTask _
-                            AndAlso Not (CBool(Me.VCO.HasCommitted _
+                            AndAlso Not (Me.VCO.HasCommitted _
                                          And Me.VCO.Committed _
                                          And (o_Predecessor.HasCommitted _
-                                            And Not o_Predecessor.Committed))) _
-                            AndAlso Not (CBool(Me.VCO.HasPriority _
+                                            And Not o_Predecessor.Committed)) _
+                            AndAlso Not (Me.VCO.HasPriority _
                                          And o_Predecessor.HasPriority _
-                                         And Me.VCO.Priority < o_Predecessor.Priority)) Then
+                                         And Me.VCO.Priority < o_Predecessor.Priority) Then
                         'If the postdecessor is uncommitted when we are committed, then it cannot be the next action.
                         'If the predecessor is a higher priority unfinished task, then we cannot proceed.
                         Me.VCO.NextAction = False

@@ -55,7 +55,7 @@ Friend Class frmAssetDictionaryEditor
 
         If s_Temp.Length > 0 Then
             s_Temp = s_Temp.Replace(CrLf, LF)
-            Dim s_Items() As String = txtNames.Text.Split(CChar(LF))
+            Dim s_Items() As String = txtNames.Text.Split(LF)
             For Each s_Item As String In s_Items
                 ' Trim also strips the CR left on each item by splitting on LF. Blank lines are
                 ' dropped.

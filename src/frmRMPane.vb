@@ -360,7 +360,7 @@ Partial Friend Class frmRMPane
 
             With cboBlocking
                 If b_TaskFound And Not i_Blocking = 0 Then
-                    Dim s_Blocking As String = CType(i_Blocking, Integer).ToString
+                    Dim s_Blocking As String = i_Blocking.ToString
                     For I_ItemIndex As Integer = 0 To .Items.Count - 1
                         If (CType(.Items(I_ItemIndex), clsTaskCBOItem)).ValueText = s_Blocking Then
                             i_CBOIndex = I_ItemIndex
@@ -1265,7 +1265,7 @@ Partial Friend Class frmRMPane
 
             With cboDeadline
                 If b_TaskFound And Not i_Deadline = 0 Then
-                    Dim s_Deadline As String = CType(i_Deadline, Integer).ToString
+                    Dim s_Deadline As String = i_Deadline.ToString
                     For I_ItemIndex As Integer = 0 To .Items.Count - 1
                         If (CType(.Items(I_ItemIndex), clsTaskCBOItem)).ValueText = s_Deadline Then
                             i_CBOIndex = I_ItemIndex
