@@ -337,15 +337,13 @@ Friend Class clsDatabase
         End If
 
         'Replace asset names with user options
-        ' (My.Resources is a namespace, not a With target: the names below are written in full)
-            ' Quoted asset placeholders, in advanced SQL too, become the user's name as an SQL
-            ' literal with quotes doubled, so a'b becomes 'a''b'. After StartQuerySession blanks
-            ' MyName, they become '' until MyName is set again.
-            s_Query = s_Query.Replace("'" & My.Resources.T_AssetNameMe & "'", _
-                                      "'" & Replace(o_G.Options.MyName, "'", "''") & "'")
-            s_Query = s_Query.Replace("'" & My.Resources.T_AssetNameMyName & "'", _
-                                      "'" & Replace(o_G.Options.MyName, "'", "''") & "'")
-        ' (end of the resource names)
+        ' Quoted asset placeholders, in advanced SQL too, become the user's name as an SQL
+        ' literal with quotes doubled, so a'b becomes 'a''b'. After StartQuerySession blanks
+        ' MyName, they become '' until MyName is set again.
+        s_Query = s_Query.Replace("'" & My.Resources.T_AssetNameMe & "'", _
+                                  "'" & Replace(o_G.Options.MyName, "'", "''") & "'")
+        s_Query = s_Query.Replace("'" & My.Resources.T_AssetNameMyName & "'", _
+                                  "'" & Replace(o_G.Options.MyName, "'", "''") & "'")
 
         Return s_Query
 

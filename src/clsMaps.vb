@@ -145,7 +145,7 @@ Friend Class clsMaps
                     If m_Maps(n_Idx).HasBeenEdited() Then
                         ' The reload flag is set while SourceMap still points at the document,
                         ' before the link is cleared below.
-                        o_SourceDoc.IsReloadRequired(False) = True   ' #202 5-7-2014 ... changes will be lost if this is not set in advance
+                        o_SourceDoc.IsReloadRequired(False) = True   ' changes will be lost if this is not set in advance
                     End If
                     o_SourceDoc.SourceMap = Nothing
                     o_SourceDoc = Nothing
