@@ -1386,9 +1386,9 @@ Friend Class clsMapReader
 			Case Else
 				If s_Entity.StartsWith(C_EntityNum) Then
 					If s_Entity.Substring(1).Trim.StartsWith(C_EntityHex, StringComparison.CurrentCultureIgnoreCase) Then
-						If Int32.TryParse(s_Entity.Substring(1).Trim.Substring(1), NumberStyles.HexNumber, CultureInfo.CurrentCulture, i_CharCode) Then s_Return = Chr(i_CharCode).ToString
+						If Int32.TryParse(s_Entity.Substring(1).Trim.Substring(1), NumberStyles.HexNumber, CultureInfo.CurrentCulture, i_CharCode) Then s_Return = Char.ConvertFromUtf32(i_CharCode)
 					Else
-						If Int32.TryParse(s_Entity.Substring(1).Trim, i_CharCode) Then s_Return = Chr(i_CharCode).ToString
+						If Int32.TryParse(s_Entity.Substring(1).Trim, i_CharCode) Then s_Return = Char.ConvertFromUtf32(i_CharCode)
 					End If
 				End If
 		End Select

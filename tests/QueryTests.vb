@@ -106,6 +106,12 @@ Public Class QueryTests
                        Assert.True(h.Click(R.T_BtnQueryRefreshCaption))
                        Assert.Equal({"Local task 2", "Remote task"}, Texts(q).Skip(1).OrderBy(Function(x) x))
                        Assert.Contains("dash {1}", q.SubTopics()(1).Notes.Text)
+                       ' A label's numeric entities become the Unicode characters they number.
+                       Find(h.Central, "Local task 2").TextLabels.AddTextLabel("&#8364;&#150;&#x1F600;")
+                       Dim q3 As Topic = NewQuery(h, "Labels", "(ast_type = 110) and (ast_name = char(8364, 150, 128512))")
+                       h.Doc.Save()
+                       Assert.True(h.Click(R.T_BtnQueryRefreshCaption))
+                       Assert.Contains("Local task 2", Texts(q3))
                    End Using
                End Sub)
     End Sub
